@@ -586,9 +586,7 @@ Partial Public Class MSDynamicsCRM
             Else
 
 
-                ' Declared with upper bound Count, so the array has Count + 1 slots and the last
-                ' one stays Nothing.
-                Dim Contacts(rmr.BusinessEntityCollection.BusinessEntities.Count) As WOClient.tpVisitorContact
+                Dim Contacts(rmr.BusinessEntityCollection.BusinessEntities.Count - 1) As WOClient.tpVisitorContact
                 Dim V As WOClient.tpVisitorContact
                 Dim i As Integer
                 Dim e As Sdk.DynamicEntity
@@ -819,8 +817,8 @@ Partial Public Class MSDynamicsCRM
             Case AttributeType.Integer
                 Dim i As Integer
                 If Integer.TryParse(val, i) Then Return CrmTypes.CreateCrmNumberProperty(name, CrmTypes.CreateCrmNumber(i)) Else Return CrmTypes.CreateCrmNumberProperty(name, CrmTypes.CreateCrmNumber(0))
-            ' Internal and PrimaryKey have no body. They fall through to the final Return Nothing,
-            ' like CalendarRules and Virtual.
+            ' Internal has no body. It falls through to the final Return Nothing, like
+            ' CalendarRules and Virtual.
             Case AttributeType.Internal
             Case AttributeType.Lookup
                 Dim cparts() As String = val.Split("/")
@@ -862,6 +860,8 @@ Partial Public Class MSDynamicsCRM
                 Dim i As Integer
                 If Integer.TryParse(val, i) Then Return CrmTypes.CreatePicklistProperty(name, CrmTypes.CreatePicklist(i)) Else Return CrmTypes.CreatePicklistProperty(name, CrmTypes.CreatePicklist(0))
             Case AttributeType.PrimaryKey
+                ' The key stays on a record that is merged and sent back as an update.
+                Return CrmTypes.CreateKeyProperty(name, CrmTypes.CreateKey(New Guid(val)))
             Case AttributeType.State
                 Return CrmTypes.CreateStateProperty(name, val)
             Case AttributeType.Status
@@ -1131,6 +1131,7 @@ Partial Public Class MSDynamicsCRM
 
         VisitorMappings.Add("tpVisitorContact>contact", emflip)
         'cases are not supported by tpVisitorContact by definition, however
+        myem = New EntityMapping
         myem("friendlyname") = "title"
         myem("postalcode") = "ticketnumber"
         myem("crmid") = "incidentid"

@@ -42,7 +42,9 @@ namespace WOClient
     InvalidParams,
     PasswordExpired,
     ItemNotFound,
-    ItemDeleted
+    ItemDeleted,
+    PERR_SERVICEERR,
+    PERR_NOSOURCECONTACT
   }
 
     [ComVisible(false)]
