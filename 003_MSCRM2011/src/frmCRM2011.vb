@@ -17,6 +17,25 @@ Public Class frmCRM2011
         AddHandler Load, AddressOf frmCRM4_Load
     End Sub
 
+    ''' <summary>
+    ''' Loads the settings file into the connector and the form, then connects to the client,
+    ''' whose events reach the handlers from here on. The timer hides the form once it shows.
+    ''' Mono raises Load again when the form's window is made anew (as ShowInTaskbar does), so
+    ''' this runs once.
+    ''' </summary>
+    Private Sub frmCRM4_Load(sender As Object, e As EventArgs)
+        If MSD IsNot Nothing Then Return
+        ChatContacts = New Hashtable
+        CallContacts = New Hashtable
+        MSD = New MSD2011
+        MSD.Settings.LoadAppSettings()
+        FillForm()
+        MyName = GetType(frmCRM2011).Assembly.GetName().Name
+        WOFactory = CreateObject("WOClient.clsPluginFactory")
+        WOP = WOFactory.GetWOPlugin()
+        Timer1.Start()
+    End Sub
+
     Private Sub FillForm()
         chkNoContact.Checked = MSD.Settings.ContactAreaOff
         ' Incident takes precedence over activity. The activity name box is only overwritten when
@@ -186,7 +205,7 @@ Public Class frmCRM2011
         End If
     End Sub
 
-    Private Sub WOPlugin_ShowConfiguration(ByRef PluginName As String)
+    Private Sub WOPlugin_ShowConfiguration(ByRef PluginName As String) Handles WOP.ShowConfiguration
         If PluginName = MyName Then
             If InvokeRequired Then
                 ShowForm()

@@ -171,7 +171,7 @@ Public Class frmSearchOptions
         If Me.ListOptions.SelectedItem IsNot Nothing Then
             Dim ToRemove As String = CStr(Me.ListOptions.SelectedItem)
             Me.ListOptions.Items.Remove(ToRemove)
-            LocalSettings.Remove(ToRemove)
+            LocalSettings.Remove(ToRemove.ToLower)
         End If
 
     End Sub

@@ -140,8 +140,15 @@ namespace WOClient
     void NotifyPluginError(ref string PluginName, ref PluginError ErrCode, ref string ErrText);
   }
 
+  /// <summary>
+  /// The client object. The three methods that share their name with an event are declared again
+  /// here, so that a call through this interface means the method.
+  /// </summary>
   public interface clsWOPlugin : _clsWOPlugin, __clsWOPlugin_Event
   {
+    new void PluginConfigurationChange(ref string PluginName, ref string Setting);
+    new void ContactFromPlugin(ref tpVisitorContact VisitorContact);
+    new void PluginSearchResult(ref string SearchedText, ref string ContactType, ref tpVisitorContact[] Contacts);
   }
 
   public interface clsPluginFactory : _clsPluginFactory

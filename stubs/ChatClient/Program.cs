@@ -2,6 +2,7 @@
 // events from the commands typed on standard input and prints every call the plug-in makes.
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Text;
@@ -55,10 +56,17 @@ namespace ChatClient
 
         /// <summary>
         /// Runs the plug-in program's entry point on an STA thread, and returns once the plug-in
-        /// has subscribed to the client's events (or a minute has passed).
+        /// has subscribed to the client's events (or a minute has passed). An assembly that the
+        /// plug-in asks for is found in its folder, whatever version it names.
         /// </summary>
         public static Thread StartPlugin(Client client, string path)
         {
+            string folder = Path.GetDirectoryName(Path.GetFullPath(path));
+            AppDomain.CurrentDomain.AssemblyResolve += (sender, e) =>
+            {
+                string file = Path.Combine(folder, new AssemblyName(e.Name).Name + ".dll");
+                return File.Exists(file) ? Assembly.LoadFrom(file) : null;
+            };
             var entry = Assembly.LoadFrom(path).EntryPoint;
             client.Advised.Reset();
             var plugin = new Thread(() => entry.Invoke(null, entry.GetParameters().Length == 0 ? null : new object[] { new string[0] }));

@@ -174,8 +174,16 @@ Public Class MSDynamicsCRMTests
         Dim chat As New tpChatSession With {.OperatorName = "Eve", .Domain = "shop.example", .IP = "10.1.2.3", .VisitorName = "Di", .Text = "Hello"}
         CRM.UpdateChatAsync(chat, "lead", created.CRMID)
 
+        Dim note As DynamicEntity = Assert.Single(NotesOn(created.CRMID))
+        Assert.Equal("Chat with Eve on shop.example", note.Properties("subject"))
+        Assert.Equal("Visitor chatted from 10.1.2.3 as Di" & vbCrLf & vbCrLf & "Hello", note.Properties("notetext"))
+        Assert.Empty(Errors)
+    End Sub
+
+    ''' <summary>The notes on a record, once one is there (or after ten seconds).</summary>
+    Friend Shared Function NotesOn(ByVal ID As String) As BusinessEntity()
         Dim query As New QueryExpression With {.EntityName = "annotation", .ColumnSet = New AllColumns, .Criteria = New FilterExpression}
-        query.Criteria.AddCondition(New ConditionExpression("objectid", ConditionOperator.Equal, created.CRMID))
+        query.Criteria.AddCondition(New ConditionExpression("objectid", ConditionOperator.Equal, ID))
         Dim notes As BusinessEntity() = Nothing
         For attempt As Integer = 1 To 100
             Dim reply As RetrieveMultipleResponse = CrmServer.Execute(New CrmAuthenticationToken With {.OrganizationName = "Example"}, New RetrieveMultipleRequest With {.Query = query})
@@ -183,11 +191,8 @@ Public Class MSDynamicsCRMTests
             If notes.Length > 0 Then Exit For
             Threading.Thread.Sleep(100)
         Next
-        Dim note As DynamicEntity = Assert.Single(notes)
-        Assert.Equal("Chat with Eve on shop.example", note.Properties("subject"))
-        Assert.Equal("Visitor chatted from 10.1.2.3 as Di" & vbCrLf & vbCrLf & "Hello", note.Properties("notetext"))
-        Assert.Empty(Errors)
-    End Sub
+        Return notes
+    End Function
 
     <Fact>
     Public Sub ABadIdIsAnErrorAndAMissingRecordClearsTheId()
