@@ -2,6 +2,9 @@ Imports System.Collections.Concurrent
 Imports System.Windows.Forms
 Imports ChatClient
 
+' The forms of the tests and of the plug-in share one display connection: one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The plug-in program, started once in this process inside the chat client stand-in, as the
 ''' client's host starts it. Calls is every call the plug-in made to the client, one line each.
