@@ -6,7 +6,7 @@ Imports Email2DBExchange
 ''' Exchange stand-in (user ann, password secret).
 ''' </summary>
 Public Class Email2DBExchangeTests
-    Private ReadOnly Mailbox As String = IO.Path.Combine(IO.Path.GetDirectoryName(PluginFixture.PathOf(GetType(Email2DBExchangeTests))), "mailbox.xml")
+    Private ReadOnly Mailbox As String = IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(Email2DBExchangeTests).Assembly.CodeBase).LocalPath), "mailbox.xml")
 
     Private Function Open(ByVal Selected As String, Optional ByVal SingleSelect As Boolean = False, Optional ByVal Password As String = "secret") As frmEmail2DBExchange
         Dim picker As New frmEmail2DBExchange With {.EWSUrl = Mailbox, .UserName = "ann", .Password = Password, .SelectedFoldersXML = Selected, .SingleSelect = SingleSelect}
