@@ -315,8 +315,8 @@ Partial Public Class MSDynamicsCRM
 
     ''' <summary>
     ''' Returns as soon as the sign-in thread starts, so True does not mean the credentials worked.
-    ''' Failures inside the thread are only stored in LastError, LastException and LastErrorText,
-    ''' not raised as NewError.
+    ''' Failures inside the thread are stored in LastError, LastException and LastErrorText, and
+    ''' raised as NewError.
     ''' </summary>
     Public Function Login(ByVal username As String, ByVal password As String, ByVal url As String, ByVal organization As String, ByVal domain As String) As Boolean
         Try
@@ -354,6 +354,7 @@ Partial Public Class MSDynamicsCRM
             LastError = WOClient.PluginError.PERR_SERVICEERR
             LastException = ex
             LastErrorText = ex.ToString
+            RaiseError(LastError, ex)
         End Try
     End Sub
 
@@ -569,6 +570,7 @@ Partial Public Class MSDynamicsCRM
             'No matches
             If isauto Then
                 'we don't need to care
+                VisitorRequests.Remove(ID)
                 Exit Sub
             Else
                 RaiseError(WOClient.PluginError.PERR_NOSOURCECONTACT, "")
@@ -581,6 +583,7 @@ Partial Public Class MSDynamicsCRM
 
                 Dim V As WOClient.tpVisitorContact
                 V = CType(VisitorRequests(ID), WOClient.tpVisitorContact)
+                VisitorRequests.Remove(ID)
                 V = EntityToContact(e, V)
                 RaiseEvent ContactReturn(V)
             Else
@@ -846,7 +849,7 @@ Partial Public Class MSDynamicsCRM
                 ' A party list is "#"-separated "type/guid" pairs, each becoming an activityparty
                 ' entity with a partyid lookup.
                 Dim partyList() As String = val.Split("#")
-                Dim de(partyList.Length) As DynamicEntity
+                Dim de(partyList.Length - 1) As DynamicEntity
                 Dim i As Integer
                 For i = 0 To partyList.Length - 1
                     Dim cparts() As String = partyList(i).Split("/")
@@ -978,7 +981,7 @@ Partial Public Class MSDynamicsCRM
             Dim c As Microsoft.Crm.Sdk.CrmFloat = CType(pr, Microsoft.Crm.Sdk.CrmFloat)
             Return c.Value.ToString()
         End If
-        If TypeOf pr Is Microsoft.Crm.Sdk.CrmMoneyProperty Then
+        If TypeOf pr Is Microsoft.Crm.Sdk.CrmMoney Then
             Dim c As Microsoft.Crm.Sdk.CrmMoney = CType(pr, Microsoft.Crm.Sdk.CrmMoney)
             Return c.Value.ToString()
         End If

@@ -172,12 +172,14 @@ Public Class frmEmail2DBExchange
 
     Private Sub AddSelected(ByVal Node As TreeNode)
 
+        ' A root node, labelled with UserName, is no folder and has no Tag.
+        If Node.Tag Is Nothing Then Exit Sub
         Dim PrettyPath As String = Node.FullPath
         Dim pos As Integer = InStr(PrettyPath, "\")
         ' Drops the root node's UserName label, e.g. "user\Inbox\Projects" becomes
         ' "Inbox\Projects".
         If pos > 0 Then PrettyPath = Mid(PrettyPath, pos + 1)
-        SelectedFoldersXML = SelectedFoldersXML & "<Folder><Id>" & Node.Tag & "</Id><Name>" & PrettyPath & "</Name></Folder>"
+        SelectedFoldersXML = SelectedFoldersXML & "<Folder><Id>" & Node.Tag & "</Id><Name>" & System.Security.SecurityElement.Escape(PrettyPath) & "</Name></Folder>"
 
     End Sub
 

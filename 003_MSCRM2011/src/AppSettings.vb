@@ -17,7 +17,7 @@
     End Sub
     Public Sub AddMapping(S As SearchMapping)
         If Not SearchTypes.Contains(S.EntityType.ToLower) Then
-            SearchTypes.Add(S.EntityType)
+            SearchTypes.Add(S.EntityType.ToLower)
         End If
         ' Keys are lowercased, so lookups ignore case. A second mapping for the same type replaces
         ' the first.
@@ -220,7 +220,7 @@
             If SetInfo.Exists Then
                 SetFile = SetInfo.OpenRead
                 Receive = Deserial.Deserialize(SetFile)
-                ' Copies every setting except ChatAutoCaseSettings.
+                ' Copies every setting.
                 SearchMappings = Receive.GetSearchMappings
                 SearchTypes = Receive.SearchTypeList
                 ContactAreaDisabled = Receive.ContactAreaOff
@@ -228,6 +228,7 @@
                 UseChatActivity = Receive.ChatCreatesActivity
                 UseChatActivityName = Receive.ChatActivityName
                 UrlOrganizationName = Receive.UrlOrganizationName
+                ChatAutoCaseSettings = Receive.ChatAutoCaseSettings
 
             End If
         Catch Ex As Exception

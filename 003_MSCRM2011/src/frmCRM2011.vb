@@ -55,8 +55,8 @@ Public Class frmCRM2011
 
     Private Sub WOP_CallbackChange(ByRef VisitorContact As WOClient.tpVisitorContact, ByRef CallbackSession As WOClient.tpCallback) Handles WOP.CallbackChange
         If VisitorContact.CRMType.ToLower = "case" Then Return
-        ' Hashtable.Add throws if this type|id key is already pending.
-        CallContacts.Add(VisitorContact.CRMType & "|" & VisitorContact.CRMID, CallbackSession)
+        ' A second callback for the same type|id key replaces the pending one.
+        CallContacts(VisitorContact.CRMType & "|" & VisitorContact.CRMID) = CallbackSession
     End Sub
 
     Public Function GetSettings() As AppSettings
@@ -68,9 +68,8 @@ Public Class frmCRM2011
     End Sub
 
     Private Sub WOP_ChatChange(ByRef VisitorContact As WOClient.tpVisitorContact, ByRef ChatSession As WOClient.tpChatSession) Handles WOP.ChatChange
-        ' Dynamics names the case entity "incident". This comparison is case-sensitive, unlike the
-        ' callback handler.
-        If VisitorContact.CRMType = "case" Then VisitorContact.CRMType = "incident"
+        ' Dynamics names the case entity "incident".
+        If VisitorContact.CRMType.ToLower = "case" Then VisitorContact.CRMType = "incident"
         MSD.UpdateChatAsync(ChatSession, VisitorContact.CRMType, VisitorContact.CRMID)
 
     End Sub
@@ -139,8 +138,7 @@ Public Class frmCRM2011
         If PluginName = MyName Then
             Try
                 ' Data must hold at least three "|"-separated parts: two login values, then the
-                ' saved app settings. With fewer, indexing throws and the empty catch ends the
-                ' update with no message.
+                ' saved app settings. With fewer, indexing throws and the client is told.
                 Dim Settings As String() = Data.Split("|"c)
                 If URL.EndsWith("/") Then
                     ' Keeps exactly one slash on each side of the organization. A URL ending in
@@ -169,7 +167,7 @@ Public Class frmCRM2011
                     If WOP IsNot Nothing Then WOP.PluginConfigurationChange(MyName, "@CRMCHATSAVE")
                 End If
             Catch ex As Exception
-
+                If WOP IsNot Nothing Then WOP.NotifyPluginError(MyName, PluginError.InvalidParams, ex.Message)
             End Try
         End If
     End Sub

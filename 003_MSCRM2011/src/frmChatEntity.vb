@@ -28,6 +28,7 @@ Public Class frmChatEntity
 
   Private Sub btnOK_Click(sender As Object, e As System.EventArgs) Handles btnOK.Click
 
+    Me.DialogResult = System.Windows.Forms.DialogResult.OK
     Me.Close()
 
   End Sub

@@ -74,6 +74,8 @@ Public Class frmSearchOptions
                 txtFields.Enabled = True
                 txtHeadings.Enabled = True
                 txtSearch.Enabled = True
+                txtFetchXML.Enabled = True
+                txtFieldToUpdate.Enabled = True
                 btnStoreFields.Enabled = True
 
                 Return
@@ -85,6 +87,8 @@ Public Class frmSearchOptions
                 txtFields.Text = ""
                 txtHeadings.Text = ""
                 txtSearch.Text = ""
+                txtFetchXML.Text = ""
+                txtFieldToUpdate.Text = ""
 
                 Select Case Me.ListOptions.SelectedItem.ToString.ToLower
                     Case "lead"

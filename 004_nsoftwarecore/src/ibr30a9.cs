@@ -268,10 +268,11 @@ class ibr30a9:ibr30ew
 	{
 		try {
 			core.j2cs.ibr30g file = new core.j2cs.ibr30g(fileName);
-			core.j2cs.ibr30c stream = new core.j2cs.ibr30c(file);
-			byte[] data = new byte[(int) file.e()];
-			stream.bp(data, 0, (int) file.e());
-			aba.b(data);
+			using (core.j2cs.ibr30c stream = new core.j2cs.ibr30c(file)) {
+				byte[] data = new byte[(int) file.e()];
+				stream.bp(data, 0, (int) file.e());
+				aba.b(data);
+			}
 		}
 		catch (System.IO.FileNotFoundException) {
 			throw new ibr30b6(901, "The file " + fileName + " could not be found.");

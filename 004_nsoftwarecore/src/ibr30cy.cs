@@ -239,8 +239,7 @@ class ibr30cy:ibr30a9
 		v(base.h.a());
 	}
 	/// <summary>
-	/// User values are placed inside single-quoted attributes without escaping, so a value
-	/// containing ' or &lt; changes the XML that is built.
+	/// User values are escaped into single-quoted attributes.
 	/// </summary>
 	public void  a(string groupName)
 	{
@@ -251,13 +250,13 @@ class ibr30cy:ibr30a9
 		{
 			ibr30eb user = (ibr30eb) userCollection.d(index);
 			usersXml.k("<User Name='");
-			usersXml.k(user.h());
+			usersXml.k(System.Security.SecurityElement.Escape(user.h()));
 			usersXml.k("'  LoginName='");
-			usersXml.k(user.g());
+			usersXml.k(System.Security.SecurityElement.Escape(user.g()));
 			usersXml.k("'  Email='");
-			usersXml.k(user.i());
+			usersXml.k(System.Security.SecurityElement.Escape(user.i()));
 			usersXml.k("'  Notes='");
-			usersXml.k(user.c());
+			usersXml.k(System.Security.SecurityElement.Escape(user.c()));
 			usersXml.k("'/>");
 		}
 		usersXml.k("</Users>");
@@ -279,13 +278,13 @@ class ibr30cy:ibr30a9
 		{
 			ibr30eb user = (ibr30eb) userCollection.d(index);
 			usersXml.k("<User Name='");
-			usersXml.k(user.h());
+			usersXml.k(System.Security.SecurityElement.Escape(user.h()));
 			usersXml.k("'  LoginName='");
-			usersXml.k(user.g());
+			usersXml.k(System.Security.SecurityElement.Escape(user.g()));
 			usersXml.k("'  Email='");
-			usersXml.k(user.i());
+			usersXml.k(System.Security.SecurityElement.Escape(user.i()));
 			usersXml.k("'  Notes='");
-			usersXml.k(user.c());
+			usersXml.k(System.Security.SecurityElement.Escape(user.c()));
 			usersXml.k("'/>");
 		}
 		usersXml.k("</Users>");

@@ -108,7 +108,7 @@ namespace nsoftware.core
       ibr30dr documentName = new ibr30dr();
       documentName.j(remoteFile);
       this.a();
-      a(p(), remoteFile);
+      a(p(), remoteFile.Length > 0 ? remoteFile : p());
       if (((ibr30ch)this).e == null) {
         uploadFile.j(p());
       }

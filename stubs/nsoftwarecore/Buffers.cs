@@ -108,7 +108,7 @@ namespace nsoftware.core.j2cs
     }
 
     /// <summary>A stream that reads a file.</summary>
-    internal class ibr30c
+    internal class ibr30c : IDisposable
     {
         private readonly Stream stream;
 
@@ -121,6 +121,8 @@ namespace nsoftware.core.j2cs
                 read += got;
             return read;
         }
+
+        public void Dispose() { stream.Dispose(); }
     }
 
     /// <summary>A value handed to the engine.</summary>

@@ -48,6 +48,10 @@ Public Class Email2DBExchangeTests
             Click(picker, "btnOK")
             Assert.Equal(DialogResult.OK, picker.DialogResult)
             Assert.Equal("<Folder><Id>AAMkInbox</Id><Name>Inbox</Name></Folder><Folder><Id>AAMkProjects</Id><Name>Inbox\Projects</Name></Folder>", picker.SelectedFoldersXML)
+            Node(picker, "AAMkRoot").Checked = True
+            Click(picker, "btnOK")
+            Dim folders As XElement = XElement.Parse("<Folders>" & picker.SelectedFoldersXML & "</Folders>")
+            Assert.Equal({"Inbox", "Inbox\Projects", "Inbox\Projects\Archive", "Sent Items", "Sent Items\Q&A"}, folders.Elements.Select(Function(f) f.Element("Name").Value))
         End Using
     End Sub
 

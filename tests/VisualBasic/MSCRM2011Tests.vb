@@ -106,7 +106,17 @@ Public Class MSCRM2011Tests
         Dim id As String = SaveVisitor("Jo " & Unique())
         Dim contact As tpVisitorContact = Visitor("lead", id)
         Dim callback As New tpCallback
-        Plugin.Raise(Sub(sink) sink.CallbackChange(contact, callback))
+        Dim thrown As Exception = Nothing
+        For Each again As Integer In {1, 2}
+            Plugin.Raise(Sub(sink)
+                             Try
+                                 sink.CallbackChange(contact, callback)
+                             Catch ex As Exception
+                                 thrown = ex
+                             End Try
+                         End Sub)
+        Next
+        Assert.Null(thrown)
         Plugin.Raise(Sub(sink) sink.ContactFromWhosOn(contact))
         AssertNoCall()
         Plugin.Raise(Sub(sink) sink.ContactFromWhosOn(contact))
@@ -162,8 +172,14 @@ Public Class MSCRM2011Tests
                           Dim list As ListBox = Control(Of ListBox)(options, "ListOptions")
                           list.SelectedItem = "Lead"
                           Assert.Equal("firstname,lastname,companyname,emailaddress1", Control(Of TextBox)(options, "txtSearch").Text)
+                          Dim saveTo As TextBox = Control(Of TextBox)(options, "txtFieldToUpdate")
+                          saveTo.Text = "description"
                           Control(Of Button)(options, "btnStoreFields").PerformClick()
+                          list.ClearSelected()
+                          list.SelectedItem = "Lead"
+                          Assert.True(saveTo.Enabled)
                           list.SelectedItem = "Account"
+                          Assert.Equal("", saveTo.Text)
                           Control(Of Button)(options, "btnStoreFields").PerformClick()
                           Control(Of Button)(options, "btnRemove").PerformClick()
                           Control(Of Button)(options, "btnOK").PerformClick()
@@ -172,8 +188,20 @@ Public Class MSCRM2011Tests
         Dim lead As SearchMapping = Plugin.Form.GetSettings().GetSearchMappings()("lead")
         Assert.Equal({"Name", "Company", "Email", "Country", "City"}, lead.ColumnHeaders)
         Assert.Equal({"firstname", "lastname", "companyname", "emailaddress1"}, lead.SearchFields)
+        Assert.Equal("description", lead.SaveToField)
         Assert.False(Plugin.Form.GetSettings().GetSearchMappings().ContainsKey("account"))
         Assert.False(options.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ChatEntityOKAnswersOK()
+        Dim result As DialogResult
+        Plugin.Form.Invoke(Sub()
+                               Dim dialog As New frmChatEntity
+                               AddHandler dialog.Shown, Sub() Control(Of Button)(dialog, "btnOK").PerformClick()
+                               result = dialog.ShowDialog()
+                           End Sub)
+        Assert.Equal(DialogResult.OK, result)
     End Sub
 End Class
 
@@ -214,12 +242,14 @@ Public Class AppSettingsTests
         Dim settings As New AppSettings
         settings.ContactAreaOff = True
         settings.UrlOrganizationName = "Sales"
+        settings.ChatAutoCaseSettings = "title"
         settings.AddMapping(New SearchMapping With {.EntityType = "contact"})
         Assert.True(settings.SaveAppSettings())
         Dim loaded As New AppSettings
         loaded.LoadAppSettings()
         Assert.True(loaded.ContactAreaOff)
         Assert.Equal("Sales", loaded.UrlOrganizationName)
+        Assert.Equal("title", loaded.ChatAutoCaseSettings)
         Assert.Equal({"contact"}, loaded.SearchTypeList)
         Assert.True(loaded.GetSearchMappings().ContainsKey("contact"))
     End Sub
