@@ -16,14 +16,14 @@ namespace WOClient.Tests
         [Fact]
         public void UserValuesReadBackFromTheGroupAndRoleXml()
         {
-            var directory = new ibr30cy(null, null);
-            directory.j("http://sharepoint.example/");
+            var directory = new DirectoryClient(null, null);
+            directory.SetUrl("http://sharepoint.example/");
             var user = new ibr30eb();
             user.e("Pat O'Brien");
             user.b("<Sales & Support>");
-            directory.q().Add(user);
+            directory.GetUsers().Add(user);
             var sent = (List<KeyValuePair<string, string>>) typeof(ibr30ew).GetField("parameters", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(directory);
-            foreach (Action<string> add in new Action<string>[] { directory.a, directory.g })
+            foreach (Action<string> add in new Action<string>[] { directory.AddUsersToGroup, directory.AddUsersToRole })
             {
                 add("Readers");
                 XElement xml = XElement.Parse(sent.Single(p => p.Key == "usersInfoXml").Value).Element("User");

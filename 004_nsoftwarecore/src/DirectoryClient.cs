@@ -7,7 +7,7 @@ namespace nsoftware.core
 /// Directory and site administration. The group, role and user collections hold the input for the
 /// add and update calls and are refilled by the get calls.
 /// </summary>
-class ibr30cy:ibr30a9
+class DirectoryClient:SharePointClient
 {
 	private ibr30fw siteInfo;
 	private int collectionScope;
@@ -15,14 +15,14 @@ class ibr30cy:ibr30a9
 	private core.j2cs.ibr30b roleCollection = new core.j2cs.ibr30b();
 	private core.j2cs.ibr30b userCollection = new core.j2cs.ibr30b();
 	private ibr30dr customWebTemplate = new ibr30dr();
-    internal ibr30gs abq = null;
-    public ibr30cy(object owner, object context):base(owner, context)
+    internal ibr30gs owner = null;
+    public DirectoryClient(object owner, object context):base(owner, context)
     {
 		if (owner is ibr30gs) {
-			abq = (ibr30gs) owner;
+			this.owner = (ibr30gs) owner;
         }
 		try {
-			e();
+			Reset();
 		}
 		catch (ibr30b6) {
 		}
@@ -31,31 +31,31 @@ class ibr30cy:ibr30a9
 	/// 0 selects the site-collection variants of the calls (…FromSite), and any other value selects
 	/// the web variants (…FromWeb).
 	/// </summary>
-	public int g()
+	public int GetScope()
 	{
 		return collectionScope;
 	}
-	public void  a(int scope)
+	public void  SetScope(int scope)
 	{
 		collectionScope = scope;
 	}
-	public core.j2cs.ibr30b f()
+	public core.j2cs.ibr30b GetGroups()
 	{
 		return groupCollection;
 	}
-	public core.j2cs.ibr30b o()
+	public core.j2cs.ibr30b GetRoles()
 	{
 		return roleCollection;
 	}
-	public core.j2cs.ibr30b q()
+	public core.j2cs.ibr30b GetUsers()
 	{
 		return userCollection;
 	}
-	public ibr30fw d()
+	public ibr30fw GetSite()
 	{
 		return siteInfo;
 	}
-	public void  a(ibr30fw site)
+	public void  SetSite(ibr30fw site)
 	{
 		siteInfo = site;
 	}
@@ -64,36 +64,36 @@ class ibr30cy:ibr30a9
 	/// request, so a bad entry stops the loop after the earlier groups have already been sent.
 	/// Errors are prefixed with the zero-based index.
 	/// </summary>
-	public void  b()
+	public void  AddGroups()
 	{
 		ibr30dr resultPath = new ibr30dr();
 		ibr30dr check = new ibr30dr();
 		for (int index = 0; index < groupCollection.a(); index++)
 		{
-			ibr30a5 group = (ibr30a5) groupCollection.d(index);
-			check.j(group.h());
+			GroupInfo group = (GroupInfo) groupCollection.d(index);
+			check.j(group.GetOwnerLogin());
 			if (check.e() == 0) {
 				throw new ibr30b6(909, "The OwnerLogin provided is invalid.");
 			}
-			check.j(group.b());
+			check.j(group.GetDefaultLogin());
 			if (check.e() == 0) {
 				throw new ibr30b6(909, "The DefaultLogin provided is invalid.");
 			}
-			check.j(group.f());
+			check.j(group.GetName());
 			if (check.e() == 0) {
 				throw new ibr30b6(909, "The group name provided is invalid.");
 			}
 			// The request state is reset on every pass so parameters from the previous group are
 			// not carried over.
-			w();
-			b("AddGroup", "directory/", resultPath);
-			g("groupName", group.f());
-			g("ownerIdentifier", group.h());
-			g("ownerType", group.g() == 0?"User":"Group");
-			g("defaultUserLoginName", group.b());
-			g("description", group.d());
+			ResetRequest();
+			PrepareCall("AddGroup", "directory/", resultPath);
+			g("groupName", group.GetName());
+			g("ownerIdentifier", group.GetOwnerLogin());
+			g("ownerType", group.GetOwnerType() == 0?"User":"Group");
+			g("defaultUserLoginName", group.GetDefaultLogin());
+			g("description", group.GetDescription());
 			try {
-				v(abd.a());
+				SendRequest(userGroupService.a());
 			}
 			catch (ibr30b6 ex) {
 				ibr30dr message = new ibr30dr();
@@ -106,18 +106,18 @@ class ibr30cy:ibr30a9
 		}
 		c8();
 	}
-	public void  b(string roleName)
+	public void  AddGroupsToRole(string roleName)
 	{
 		ibr30dr resultPath = new ibr30dr();
 		for (int index = 0; index < groupCollection.a(); index++)
 		{
-			ibr30a5 group = (ibr30a5) groupCollection.d(index);
-			w();
-			b("AddGroupToRole", "directory/", resultPath);
+			GroupInfo group = (GroupInfo) groupCollection.d(index);
+			ResetRequest();
+			PrepareCall("AddGroupToRole", "directory/", resultPath);
 			g("roleName", roleName);
-			g("groupName", group.f());
+			g("groupName", group.GetName());
 			try {
-				v(abd.a());
+				SendRequest(userGroupService.a());
 			}
 			catch (ibr30b6 ex) {
 				ibr30dr message = new ibr30dr();
@@ -131,21 +131,21 @@ class ibr30cy:ibr30a9
 		}
 		c8();
 	}
-	public void  k()
+	public void  AddRoles()
 	{
 		ibr30dr resultPath = new ibr30dr();
 		for (int index = 0; index < roleCollection.a(); index++)
 		{
 			ibr30fo role = (ibr30fo) roleCollection.d(index);
-			w();
-			b("AddRoleDef", "directory/", resultPath);
+			ResetRequest();
+			PrepareCall("AddRoleDef", "directory/", resultPath);
 			g("roleName", role.h());
 			g("description", role.e());
 			ibr30dr mask = new ibr30dr();
 			mask.a(role.g());
 			g("permissionMask", mask.a());
 			try {
-				v(abd.a());
+				SendRequest(userGroupService.a());
 			}
 			catch (ibr30b6 ex) {
 				ibr30dr message = new ibr30dr();
@@ -162,11 +162,11 @@ class ibr30cy:ibr30a9
 	/// Creates a site through Admin.asmx. Lcid is fixed at 1033. If the template value is outside
 	/// 0–12, no WebTemplate parameter is sent.
 	/// </summary>
-	public void  c()
+	public void  CreateSite()
 	{
 		ibr30dr resultPath = new ibr30dr();
-		w();
-		d("CreateSite", resultPath);
+		ResetRequest();
+		PrepareCall("CreateSite", resultPath);
 		g("Url", siteInfo.d());
 		g("Title", siteInfo.b());
 		g("Description", siteInfo.c());
@@ -236,12 +236,12 @@ class ibr30cy:ibr30a9
 		g("OwnerEmail", siteInfo.g());
 		g("PortalUrl", "");
 		g("PortalName", "");
-		v(base.h.a());
+		SendRequest(adminService.a());
 	}
 	/// <summary>
 	/// User values are escaped into single-quoted attributes.
 	/// </summary>
-	public void  a(string groupName)
+	public void  AddUsersToGroup(string groupName)
 	{
 		ibr30dr resultPath = new ibr30dr();
 		ibr30dr usersXml = new ibr30dr();
@@ -260,16 +260,16 @@ class ibr30cy:ibr30a9
 			usersXml.k("'/>");
 		}
 		usersXml.k("</Users>");
-		w();
-		b("AddUserCollectionToGroup", "directory/", resultPath);
+		ResetRequest();
+		PrepareCall("AddUserCollectionToGroup", "directory/", resultPath);
 		g("groupName", groupName);
 		g("usersInfoXml", usersXml.a());
-		v(abd.a());
+		SendRequest(userGroupService.a());
 	}
 	/// <summary>
 	/// Builds the same user XML as the method above, but for a role.
 	/// </summary>
-	public void  g(string roleName)
+	public void  AddUsersToRole(string roleName)
 	{
 		ibr30dr resultPath = new ibr30dr();
 		ibr30dr usersXml = new ibr30dr();
@@ -288,85 +288,85 @@ class ibr30cy:ibr30a9
 			usersXml.k("'/>");
 		}
 		usersXml.k("</Users>");
-		w();
-		b("AddUserCollectionToRole", "directory/", resultPath);
+		ResetRequest();
+		PrepareCall("AddUserCollectionToRole", "directory/", resultPath);
 		g("roleName", roleName);
 		g("usersInfoXml", usersXml.a());
-		v(abd.a());
+		SendRequest(userGroupService.a());
 	}
-	public void  c(string groupName)
+	public void  RemoveGroup(string groupName)
 	{
 		ibr30dr resultPath = new ibr30dr();
-		w();
-		b("RemoveGroup", "directory/", resultPath);
+		ResetRequest();
+		PrepareCall("RemoveGroup", "directory/", resultPath);
 		g("groupName", groupName);
-		v(abd.a());
+		SendRequest(userGroupService.a());
 	}
-	public void  b(string roleName, string groupName)
+	public void  RemoveGroupFromRole(string roleName, string groupName)
 	{
 		ibr30dr resultPath = new ibr30dr();
-		w();
-		b("RemoveGroupFromRole", "directory/", resultPath);
+		ResetRequest();
+		PrepareCall("RemoveGroupFromRole", "directory/", resultPath);
 		g("roleName", roleName);
 		g("groupName", groupName);
-		v(abd.a());
+		SendRequest(userGroupService.a());
 	}
-	public void  d(string roleName)
+	public void  RemoveRole(string roleName)
 	{
 		ibr30dr resultPath = new ibr30dr();
-		w();
-		b("RemoveRole", "directory/", resultPath);
+		ResetRequest();
+		PrepareCall("RemoveRole", "directory/", resultPath);
 		g("roleName", roleName);
-		v(abd.a());
+		SendRequest(userGroupService.a());
 	}
-	public void  e(string siteUrl)
+	public void  DeleteSite(string siteUrl)
 	{
 		ibr30dr resultPath = new ibr30dr();
-		w();
-		d("DeleteSite", resultPath);
+		ResetRequest();
+		PrepareCall("DeleteSite", resultPath);
 		g("Url", siteUrl);
-		v(base.h.a());
+		SendRequest(adminService.a());
 	}
-	public void  f(string userLoginName)
+	public void  RemoveUser(string userLoginName)
 	{
 		ibr30dr resultPath = new ibr30dr();
 		string methodName = collectionScope == 0?"RemoveUserFromSite":"RemoveUserFromWeb";
-		w();
-		b(methodName, "directory/", resultPath);
+		ResetRequest();
+		PrepareCall(methodName, "directory/", resultPath);
 		g("userLoginName", userLoginName);
-		v(abd.a());
+		SendRequest(userGroupService.a());
 	}
-	public void  c(string groupName, string userLoginName)
+	public void  RemoveUserFromGroup(string groupName, string userLoginName)
 	{
 		ibr30dr resultPath = new ibr30dr();
-		w();
-		b("RemoveUserFromGroup", "directory/", resultPath);
+		ResetRequest();
+		PrepareCall("RemoveUserFromGroup", "directory/", resultPath);
 		g("groupName", groupName);
 		g("userLoginName", userLoginName);
-		v(abd.a());
+		SendRequest(userGroupService.a());
 	}
-	public void  a(string roleName, string userLoginName)
+	public void  RemoveUserFromRole(string roleName, string userLoginName)
 	{
 		ibr30dr resultPath = new ibr30dr();
-		w();
-		b("RemoveUserFromRole", "directory/", resultPath);
+		ResetRequest();
+		PrepareCall("RemoveUserFromRole", "directory/", resultPath);
 		g("roleName", roleName);
 		g("userLoginName", userLoginName);
-		v(abd.a());
+		SendRequest(userGroupService.a());
 	}
 	/// <summary>
 	/// Replaces the group collection with the reply's contents and raises one event per group. The
 	/// collection is cleared before the request, so a failed call leaves it empty.
 	/// </summary>
-	public void  a()
+	public void  ListGroups()
 	{
 		ibr30dr resultPath = new ibr30dr();
 		ibr30dr path = new ibr30dr();
 		string methodName = collectionScope == 0?"GetGroupCollectionFromSite":"GetGroupCollectionFromWeb";
-		w();
+		ResetRequest();
 		groupCollection.Clear();
-		b(methodName, "directory/", resultPath);
-		v(abd.a());
+		PrepareCall(methodName, "directory/", resultPath);
+		SendRequest(userGroupService.a());
 		path.j(resultPath.a());
 		path.k("/");
 		path.k(methodName);
@@ -383,25 +383,25 @@ class ibr30cy:ibr30a9
 			path.d(index + 1);
 			path.k("]");
 			y(path.a());
-			ibr30a5 newGroup = new ibr30a5();
-			groupCollection.Add((object) newGroup);
+			GroupInfo newGroup = new GroupInfo();
+			groupCollection.Add(newGroup);
 			// c() is read right after Add, which relies on it returning the item just added.
-			ibr30a5 group = (ibr30a5) groupCollection.c();
-			group.a(o("ID"));
-			group.e(o("Name"));
-			group.d(o("Description"));
-			a(o("Description"), o("ID"), o("Name"), "", "");
+			GroupInfo group = (GroupInfo) groupCollection.c();
+			group.SetId(GetAttribute("ID"));
+			group.SetName(GetAttribute("Name"));
+			group.SetDescription(GetAttribute("Description"));
+			OnGroup(GetAttribute("Description"), GetAttribute("ID"), GetAttribute("Name"), "", "");
 		}
 		c8();
 	}
-	public void  h()
+	public void  ListRoles()
 	{
 		ibr30dr resultPath = new ibr30dr();
 		ibr30dr path = new ibr30dr();
-		w();
+		ResetRequest();
 		roleCollection.Clear();
-		b("GetRolesAndPermissionsForSite", "directory/", resultPath);
-		v(abd.a());
+		PrepareCall("GetRolesAndPermissionsForSite", "directory/", resultPath);
+		SendRequest(userGroupService.a());
 		path.j(resultPath.a());
 		path.k("/Roles/");
 		y(path.a());
@@ -413,29 +413,29 @@ class ibr30cy:ibr30a9
 			path.k("]");
 			y(path.a());
 			ibr30fo newRole = new ibr30fo();
-			roleCollection.Add((object) newRole);
+			roleCollection.Add(newRole);
 			ibr30fo role = (ibr30fo) roleCollection.c();
-			role.a(o("ID"));
-			role.e(o("Name"));
-			role.d(o("Description"));
-			role.a(k("True", o("Hidden")) == 0);
-			role.c(o("Type"));
+			role.a(GetAttribute("ID"));
+			role.e(GetAttribute("Name"));
+			role.d(GetAttribute("Description"));
+			role.a(k("True", GetAttribute("Hidden")) == 0);
+			role.c(GetAttribute("Type"));
 			// A BasePermissions value of "FullMask" is stored as -1. Any other value is parsed as
 			// a number.
-			role.a((long) (i("FullMask", o("BasePermissions")) == 0?- 1:av(o("BasePermissions"))));
-			a(role.e(), role.b(), role.f(), role.h(), role.g(), role.d());
+			role.a((long) (i("FullMask", GetAttribute("BasePermissions")) == 0?- 1:av(GetAttribute("BasePermissions"))));
+			OnRole(role.e(), role.b(), role.f(), role.h(), role.g(), role.d());
 		}
 		c8();
 	}
-	public void  i()
+	public void  ListUsers()
 	{
 		ibr30dr resultPath = new ibr30dr();
 		ibr30dr path = new ibr30dr();
 		string methodName = collectionScope == 0?"GetUserCollectionFromSite":"GetUserCollectionFromWeb";
-		w();
+		ResetRequest();
 		userCollection.Clear();
-		b(methodName, "directory/", resultPath);
-		v(abd.a());
+		PrepareCall(methodName, "directory/", resultPath);
+		SendRequest(userGroupService.a());
 		path.j(resultPath.a());
 		path.k("/");
 		path.k(methodName);
@@ -451,36 +451,36 @@ class ibr30cy:ibr30a9
 			path.k("]");
 			y(path.a());
 			ibr30eb newUser = new ibr30eb();
-			userCollection.Add((object) newUser);
+			userCollection.Add(newUser);
 			ibr30eb user = (ibr30eb) userCollection.c();
-			user.a(o("ID"));
-			user.f(o("Sid"));
-			user.e(o("Name"));
-			user.d(o("LoginName"));
-			user.c(o("Email"));
-			user.b(o("Notes"));
-			user.b(k("True", o("IsSiteAdmin")) == 0);
-			user.a(k("True", o("IsDomainGroup")) == 0);
-			a(user.i(), user.d(), user.e(), user.a(), user.g(), user.h(), user.c(), user.f());
+			user.a(GetAttribute("ID"));
+			user.f(GetAttribute("Sid"));
+			user.e(GetAttribute("Name"));
+			user.d(GetAttribute("LoginName"));
+			user.c(GetAttribute("Email"));
+			user.b(GetAttribute("Notes"));
+			user.b(k("True", GetAttribute("IsSiteAdmin")) == 0);
+			user.a(k("True", GetAttribute("IsDomainGroup")) == 0);
+			OnUser(user.i(), user.d(), user.e(), user.a(), user.g(), user.h(), user.c(), user.f());
 		}
 		c8();
 	}
-	public void  j()
+	public void  UpdateGroups()
 	{
 		ibr30dr resultPath = new ibr30dr();
 		for (int index = 0; index < groupCollection.a(); index++)
 		{
-			ibr30a5 group = (ibr30a5) groupCollection.d(index);
-			w();
-			b("UpdateGroupInfo", "directory/", resultPath);
-			g("oldGroupName", group.f());
+			GroupInfo group = (GroupInfo) groupCollection.d(index);
+			ResetRequest();
+			PrepareCall("UpdateGroupInfo", "directory/", resultPath);
+			g("oldGroupName", group.GetName());
 			// An empty new name keeps the current name, so only the other fields are updated.
-			g("groupName", aw(group.c()) == 0?group.f():group.c());
-			g("ownerIdentifier", group.h());
-			g("ownerType", group.g() == 0?"User":"Group");
-			g("description", group.d());
+			g("groupName", aw(group.GetNewName()) == 0?group.GetName():group.GetNewName());
+			g("ownerIdentifier", group.GetOwnerLogin());
+			g("ownerType", group.GetOwnerType() == 0?"User":"Group");
+			g("description", group.GetDescription());
 			try {
-				v(abd.a());
+				SendRequest(userGroupService.a());
 			}
 			catch (ibr30b6 ex) {
 				ibr30dr message = new ibr30dr();
@@ -493,14 +493,14 @@ class ibr30cy:ibr30a9
 		}
 		c8();
 	}
-	public void  n()
+	public void  UpdateRoles()
 	{
 		ibr30dr resultPath = new ibr30dr();
 		for (int index = 0; index < roleCollection.a(); index++)
 		{
 			ibr30fo role = (ibr30fo) roleCollection.d(index);
-			w();
-			b("UpdateRoleDefInfo", "directory/", resultPath);
+			ResetRequest();
+			PrepareCall("UpdateRoleDefInfo", "directory/", resultPath);
 			g("oldRoleName", role.h());
 			// An empty new role name keeps the old role name.
 			g("roleName", aw(role.c()) == 0?role.h():role.c());
@@ -509,7 +509,7 @@ class ibr30cy:ibr30a9
 			mask.a(role.g());
 			g("permissionMask", mask.a());
 			try {
-				v(abd.a());
+				SendRequest(userGroupService.a());
 			}
 			catch (ibr30b6 ex) {
 				ibr30dr message = new ibr30dr();
@@ -522,20 +522,20 @@ class ibr30cy:ibr30a9
 		}
 		c8();
 	}
-	public void  l()
+	public void  UpdateUsers()
 	{
 		ibr30dr resultPath = new ibr30dr();
 		for (int index = 0; index < userCollection.a(); index++)
 		{
 			ibr30eb user = (ibr30eb) userCollection.d(index);
-			w();
-			b("UpdateUserInfo", "directory/", resultPath);
+			ResetRequest();
+			PrepareCall("UpdateUserInfo", "directory/", resultPath);
 			g("userLoginName", user.g());
 			g("userName", user.h());
 			g("userEmail", user.i());
 			g("userNotes", user.c());
 			try {
-				v(abd.a());
+				SendRequest(userGroupService.a());
 			}
 			catch (ibr30b6 ex) {
 				ibr30dr message = new ibr30dr();
@@ -548,15 +548,15 @@ class ibr30cy:ibr30a9
 		}
 		c8();
 	}
-	public void  n(string userLoginName)
+	public void  ListGroupsOfUser(string userLoginName)
 	{
 		ibr30dr resultPath = new ibr30dr();
 		ibr30dr path = new ibr30dr();
-		w();
+		ResetRequest();
 		groupCollection.Clear();
-		b("GetGroupCollectionFromUser", "directory/", resultPath);
+		PrepareCall("GetGroupCollectionFromUser", "directory/", resultPath);
 		g("userLoginName", userLoginName);
-		v(abd.a());
+		SendRequest(userGroupService.a());
 		path.j(resultPath.a());
 		path.k("/GetGroupCollectionFromUser/Groups/");
 		y(path.a());
@@ -567,25 +567,25 @@ class ibr30cy:ibr30a9
 			path.d(index + 1);
 			path.k("]");
 			y(path.a());
-			ibr30a5 newGroup = new ibr30a5();
-			groupCollection.Add((object) newGroup);
-			ibr30a5 group = (ibr30a5) groupCollection.c();
-			group.a(o("ID"));
-			group.e(o("Name"));
-			group.d(o("Description"));
-			a(o("Description"), o("ID"), o("Name"), "", "");
+			GroupInfo newGroup = new GroupInfo();
+			groupCollection.Add(newGroup);
+			GroupInfo group = (GroupInfo) groupCollection.c();
+			group.SetId(GetAttribute("ID"));
+			group.SetName(GetAttribute("Name"));
+			group.SetDescription(GetAttribute("Description"));
+			OnGroup(GetAttribute("Description"), GetAttribute("ID"), GetAttribute("Name"), "", "");
 		}
 		c8();
 	}
-	public void  i(string userLoginName)
+	public void  ListRolesOfUser(string userLoginName)
 	{
 		ibr30dr resultPath = new ibr30dr();
 		ibr30dr path = new ibr30dr();
-		w();
+		ResetRequest();
 		roleCollection.Clear();
-		b("GetRoleCollectionFromUser", "directory/", resultPath);
+		PrepareCall("GetRoleCollectionFromUser", "directory/", resultPath);
 		g("userLoginName", userLoginName);
-		v(abd.a());
+		SendRequest(userGroupService.a());
 		path.j(resultPath.a());
 		path.k("/GetRoleCollectionFromUser/Roles/");
 		y(path.a());
@@ -597,44 +597,44 @@ class ibr30cy:ibr30a9
 			path.k("]");
 			y(path.a());
 			ibr30fo newRole = new ibr30fo();
-			roleCollection.Add((object) newRole);
+			roleCollection.Add(newRole);
 			ibr30fo role = (ibr30fo) roleCollection.c();
-			role.a(o("ID"));
-			role.e(o("Name"));
-			role.d(o("Description"));
-			role.a(k("True", o("Hidden")) == 0);
-			role.c(o("Type"));
-			role.a((long) (i("FullMask", o("BasePermissions")) == 0?- 1:av(o("BasePermissions"))));
-			a(role.e(), role.b(), role.f(), role.h(), role.g(), role.d());
+			role.a(GetAttribute("ID"));
+			role.e(GetAttribute("Name"));
+			role.d(GetAttribute("Description"));
+			role.a(k("True", GetAttribute("Hidden")) == 0);
+			role.c(GetAttribute("Type"));
+			role.a((long) (i("FullMask", GetAttribute("BasePermissions")) == 0?- 1:av(GetAttribute("BasePermissions"))));
+			OnRole(role.e(), role.b(), role.f(), role.h(), role.g(), role.d());
 		}
 		c8();
 	}
 	/// <summary>
 	/// The event forwarders do nothing when the owner is not the expected type.
 	/// </summary>
-	public void  a(string description, string groupId, string groupName, string ownerLogin, string ownerName)
+	public void  OnGroup(string description, string groupId, string groupName, string ownerLogin, string ownerName)
 	{
-        if (abq != null) abq.c(description, groupId, groupName, ownerLogin, ownerName);
+        if (owner != null) owner.c(description, groupId, groupName, ownerLogin, ownerName);
 	}
-	public void  a(string description, bool hidden, string roleId, string roleName, long permissionMask, string roleType)
+	public void  OnRole(string description, bool hidden, string roleId, string roleName, long permissionMask, string roleType)
 	{
-        if (abq != null) abq.a(description, hidden, roleId, roleName, permissionMask, roleType);
+        if (owner != null) owner.a(description, hidden, roleId, roleName, permissionMask, roleType);
 	}
-	public void  a(string email, string userId, bool firstFlag, bool secondFlag, string loginName, string userName, string notes, string sid)
+	public void  OnUser(string email, string userId, bool firstFlag, bool secondFlag, string loginName, string userName, string notes, string sid)
 	{
-        if (abq != null) abq.a(email, userId, firstFlag, secondFlag, loginName, userName, notes, sid);
+        if (owner != null) owner.a(email, userId, firstFlag, secondFlag, loginName, userName, notes, sid);
 	}
 	public override void  da(int code, string description)
 	{
-        if (abq != null) abq.h(code, description);
+        if (owner != null) owner.h(code, description);
 	}
 	public override void  de(byte[] data, string first, string second, string third, bool[] flags)
 	{
-        if (abq != null) abq.de(data, first, second, third, flags);
+        if (owner != null) owner.de(data, first, second, third, flags);
 	}
 	public override void  dd(string text)
 	{
-        if (abq != null) abq.dd(text);
+        if (owner != null) owner.dd(text);
 	}
 	protected internal override string c6(ibr30gh setting)
 	{

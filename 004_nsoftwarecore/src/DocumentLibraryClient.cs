@@ -7,9 +7,9 @@ namespace nsoftware.core
   /// Document library client; each operation first checks that a library is set, then posts an
   /// encoded request or a list query and forwards events to the owner if one is present.
   /// </summary>
-  internal class ibr30hk : ibr30a9
+  internal class DocumentLibraryClient : SharePointClient
   {
-    public ibr30hk(Object parent, Object context) : base(parent, context)
+    public DocumentLibraryClient(Object parent, Object context) : base(parent, context)
     {
       if (parent is ibr30cm)
       {
@@ -19,23 +19,23 @@ namespace nsoftware.core
       // still succeeds.
       try
       {
-          e();
+          Reset();
       }
       catch (ibr30b6)
       {
       }
     }
 
-    public ibr30b d()
+    public ibr30b GetVersions()
     {
         return versions;
     }
 
-    public String p() {
+    public String GetLocalFile() {
       return localFile.a();
     }
 
-    public void h(String fileName) {
+    public void SetLocalFile(String fileName) {
       localFile.a(fileName);
     }
 
@@ -43,7 +43,7 @@ namespace nsoftware.core
     /// Empties every request and response buffer and the version list before the base reset, so no
     /// data carries over between sessions.
     /// </summary>
-    public void e() {
+    public void Reset() {
       localFile.a("");
       documentId.j("");
       library.j("");
@@ -54,14 +54,14 @@ namespace nsoftware.core
       response.j("");
       requestBody.j("");
       request.j("");
-      base.e();
+      base.Reset();
     }
 
     /// <summary>
     /// A reply that holds "msg=" is turned into error 909, with the text from after "msg=" up to
     /// the next newline; a match at offset 0 is not treated as an error.
     /// </summary>
-    private void a(String reply) {
+    private void CheckReply(String reply) {
       ibr30dr text = new ibr30dr();
       text.l(reply);
       int position = text.e("msg=");
@@ -75,47 +75,47 @@ namespace nsoftware.core
     /// Posts one urlencoded request and stores the reply in result; the pending upload file is
     /// cleared afterwards so a later request does not resend it.
     /// </summary>
-    private void a(ibr30dr body, ibr30dr result) {
+    private void Post(ibr30dr body, ibr30dr result) {
       base.a2();
       m(1);
-      p(u());
-      w(x());
+      SetTransportLogin(GetLogin());
+      SetTransportPassword(GetPassword());
       am("application/x-vermeer-urlencoded");
       ai("X-Vermeer-Content-Type: application/x-vermeer-urlencoded");
-      ((ibr30ak)this).a(0L);
+      a(0L);
       if (uploadFile.e() > 0) {
         ao(uploadFile.a());
       }
       a(body.c());
       // An explicit target URL takes priority; otherwise the author.dll path is appended to the
       // base URL.
-      if (abj.e() > 0) {
-        q(abj.a());
+      if (siteUrl.e() > 0) {
+        SetTransportUrl(siteUrl.a());
         n(2);
       }
       else {
         ibr30dr url = new ibr30dr();
-        url.j(abi.a());
+        url.j(serverUrl.a());
         url.k("_vti_bin/_vti_aut/author.dll");
-        q(url.a());
+        SetTransportUrl(url.a());
         n(2);
       }
       result.b(bk());
       uploadFile.j("");
     }
 
-    public void i(String remoteFile) {
+    public void Upload(String remoteFile) {
       ibr30dr documentName = new ibr30dr();
       documentName.j(remoteFile);
-      this.a();
-      a(p(), remoteFile.Length > 0 ? remoteFile : p());
+      CheckLibrary();
+      CheckFileNames(GetLocalFile(), remoteFile.Length > 0 ? remoteFile : GetLocalFile());
       if (((ibr30ch)this).e == null) {
-        uploadFile.j(p());
+        uploadFile.j(GetLocalFile());
       }
       // With no remote name, the name is taken from the local path after its last separator; for
       // "C:\docs\a.txt" that gives "a.txt".
       if (documentName.e() == 0) {
-        documentName.j(p());
+        documentName.j(GetLocalFile());
         int backslash = documentName.a('\\');
         int slash = documentName.a('/');
         if (backslash != -1 && backslash > slash) {
@@ -137,15 +137,15 @@ namespace nsoftware.core
       request.f(docComment.a());
       request.k("&keep_checked_out=false\n");
       requestBody.j(request.a());
-      a(requestBody, response);
-      this.a(response.a());
+      Post(requestBody, response);
+      CheckReply(response.a());
     }
 
     /// <summary>
     /// Creates one folder under the library, marked browsable and scriptable.
     /// </summary>
-    public void g(String folder) {
-      this.a();
+    public void CreateFolder(String folder) {
+      CheckLibrary();
       if (aw(folder) <= 0) {
         throw new ibr30b6(903, "The folder name you provided was invalid.");
       }
@@ -157,18 +157,18 @@ namespace nsoftware.core
       request.k(";meta_info=[vti_isbrowsable;BR|true;");
       request.k("vti_isscriptable;BR|true]]]");
       requestBody.j(request.a());
-      a(requestBody, response);
-      this.a(response.a());
+      Post(requestBody, response);
+      CheckReply(response.a());
     }
 
-    public void b(String remoteFile, String comment) {
-      this.a();
+    public void CheckIn(String remoteFile, String comment) {
+      CheckLibrary();
       if (remoteFile == null || remoteFile.Length == 0) {
         throw new ibr30b6(908, "The remote filename you provided is invalid.");
       }
       // When a local file is set, it is uploaded before the checkin request is sent.
       if (localFile.b() != 0) {
-        i(remoteFile);
+        Upload(remoteFile);
       }
       request.j("method=checkin+document%3a5%2e0%2e2%2e6738&document_name=");
       request.f(library.a());
@@ -177,24 +177,24 @@ namespace nsoftware.core
       request.k("&comment=");
       request.f(comment);
       request.k("&keep_checked_out=false\n");
-      uploadFile.j(p());
-      a(request, response);
-      this.a(response.a());
+      uploadFile.j(GetLocalFile());
+      Post(request, response);
+      CheckReply(response.a());
     }
 
-    public void d(String remoteFile) {
-      this.a();
+    public void CheckOut(String remoteFile) {
+      CheckLibrary();
       // Unlike the other operations, the library and file names are appended without escaping.
       request.j("method=checkout+document%3a5%2e0%2e2%2e6738&document_name=");
       request.k(library.a());
       request.k("/");
       request.k(remoteFile);
-      a(request, response);
-      this.a(response.a());
+      Post(request, response);
+      CheckReply(response.a());
     }
 
-    public void c(String remoteFile) {
-      this.a();
+    public void UndoCheckOut(String remoteFile) {
+      CheckLibrary();
       if (remoteFile.Length == 0) {
         throw new ibr30b6(908, "The remote filename you provided is invalid.");
       }
@@ -202,15 +202,15 @@ namespace nsoftware.core
       request.f(library.a());
       request.k("/");
       request.f(remoteFile);
-      a(request, response);
-      this.a(response.a());
+      Post(request, response);
+      CheckReply(response.a());
     }
 
     /// <summary>
     /// A null name throws here before any check, and an empty name gives error 908.
     /// </summary>
     public override void c5(String remoteFile) {
-      this.a();
+      CheckLibrary();
       if (remoteFile.Length == 0) {
         throw new ibr30b6(908, "The remote filename you provided is invalid.");
       }
@@ -219,16 +219,16 @@ namespace nsoftware.core
       request.k("/");
       request.f(remoteFile);
       request.k("]");
-      a(request, response);
-      this.a(response.a());
+      Post(request, response);
+      CheckReply(response.a());
     }
 
     /// <summary>
     /// Downloads the remote file into the local file unless an output stream is set; one of the two
     /// is required.
     /// </summary>
-    public void m(String remoteFile) {
-      this.a();
+    public void Download(String remoteFile) {
+      CheckLibrary();
       if (localFile.b() == 0 && ((ibr30ch)this).i == null) {
         throw new ibr30b6(908, "The local filename you provided is invalid.");
       }
@@ -237,16 +237,16 @@ namespace nsoftware.core
       }
       base.a2();
       m(1);
-      p(u());
-      w(x());
+      SetTransportLogin(GetLogin());
+      SetTransportPassword(GetPassword());
       if (((ibr30ch)this).i == null) {
-        base.h(p());
+        base.h(GetLocalFile());
       }
-      request.j(abi.a());
+      request.j(serverUrl.a());
       request.f(library.a());
       request.k("/");
       request.f(remoteFile);
-      q(request.a());
+      SetTransportUrl(request.a());
       n(1);
     }
 
@@ -254,13 +254,13 @@ namespace nsoftware.core
     /// Lists the library, or the Subfolder setting when that is not empty, raising one entry event
     /// per row and keeping each row's raw text in RawEntry while its event runs.
     /// </summary>
-    public void c() {
+    public void ListDocuments() {
       ibr30dr listPath = new ibr30dr();
       ibr30dr xpath = new ibr30dr();
       ibr30dr queryOptions = new ibr30dr();
-      w();
-      this.a();
-      d("GetListItems", listPath);
+      ResetRequest();
+      CheckLibrary();
+      PrepareCall("GetListItems", listPath);
       g("listName", library.a());
       g("viewName", "");
       g("viewFields", "");
@@ -282,7 +282,7 @@ namespace nsoftware.core
         g("queryOptions", "<QueryOptions />");
       }
       g("webID", "");
-      v(abb.a());
+      SendRequest(listsService.a());
       xpath.j(listPath.a());
       xpath.k("/listitems/rs:data/");
       y(xpath.a());
@@ -302,20 +302,20 @@ namespace nsoftware.core
         ibr30dr checkoutUser = new ibr30dr();
         ibr30dr version = new ibr30dr();
         ibr30dr objectType = new ibr30dr();
-        a("ows_LinkFilename", name);
+        ReadField("ows_LinkFilename", name);
         // Some rows have no LinkFilename, so NameOrTitle serves as the name instead.
         if (name.e() == 0) {
-          a("ows_NameOrTitle", name);
+          ReadField("ows_NameOrTitle", name);
         }
-        a("ows_FileRef", fileRef);
-        a("ows_Created_x0020_Date", created);
-        a("ows_Last_x0020_Modified", modified);
-        a("ows_Editor", editor);
-        a("ows_CheckoutUser", checkoutUser);
-        a("ows_owshiddenversion", version);
-        a("ows_FSObjType", objectType);
+        ReadField("ows_FileRef", fileRef);
+        ReadField("ows_Created_x0020_Date", created);
+        ReadField("ows_Last_x0020_Modified", modified);
+        ReadField("ows_Editor", editor);
+        ReadField("ows_CheckoutUser", checkoutUser);
+        ReadField("ows_owshiddenversion", version);
+        ReadField("ows_FSObjType", objectType);
         // An FSObjType of "1" marks the row as a folder.
-        a(name.a(), fileRef.a(), created.a(), modified.a(), editor.a(), checkoutUser.a(), version.a(), (k(objectType.a(), "1") == 0));
+        OnDocument(name.a(), fileRef.a(), created.a(), modified.a(), editor.a(), checkoutUser.a(), version.a(), (k(objectType.a(), "1") == 0));
         rawEntry.b();
       }
       c8();
@@ -324,8 +324,8 @@ namespace nsoftware.core
     /// <summary>
     /// Renames within the library; oldName is appended without escaping, unlike newName.
     /// </summary>
-    public void c(String oldName, String newName) {
-      this.a();
+    public void Rename(String oldName, String newName) {
+      CheckLibrary();
       request.b();
       request.k("method=move+document%3a5%2e0%2e2%2e6738&service_name=/&oldUrl=");
       request.k(library.a());
@@ -337,17 +337,17 @@ namespace nsoftware.core
       request.f(newName);
       request.k("&url_list=[]&rename_option=findbacklinks&put_option=edit");
       requestBody.j(request.a());
-      a(requestBody, response);
-      this.a(response.a());
+      Post(requestBody, response);
+      CheckReply(response.a());
     }
 
     /// <summary>
     /// Field values come as "id;#text"; only the text after the first ";#" is kept, and a value
     /// ending at that separator becomes empty. For "3;#Bob" the result is "Bob".
     /// </summary>
-    private void a(String field, ibr30dr value) {
+    private void ReadField(String field, ibr30dr value) {
       ibr30dr separator = new ibr30dr();
-      value.j(o(field));
+      value.j(GetAttribute(field));
       separator.j(";#");
       int position = value.e(separator.a());
       if (position >= 0) {
@@ -360,7 +360,7 @@ namespace nsoftware.core
       }
     }
 
-    private void a(String localName, String remoteName) {
+    private void CheckFileNames(String localName, String remoteName) {
       if (localName.Length == 0 && ((ibr30ch)this).e == null) {
         throw new ibr30b6(908, "The local filename you provided is invalid.");
       }
@@ -369,30 +369,30 @@ namespace nsoftware.core
       }
     }
 
-    private void a() {
-      v();
+    private void CheckLibrary() {
+      CheckUrl();
       if (library.e() == 0) {
         throw new ibr30b6(904, "No Library has been specified.");
       }
     }
 
-    public String b() {
+    public String GetLibrary() {
       return library.a();
     }
 
-    public void e(String libraryName) {
+    public void SetLibrary(String libraryName) {
       library.j(libraryName);
     }
 
-    public void b(String document, String folder, String newName) {
-      a(document, folder, newName, true);
+    public void Copy(String document, String folder, String newName) {
+      MoveOrCopy(document, folder, newName, true);
     }
 
     /// <summary>
     /// Looks up a file by name and returns its _dlc_DocId from the MetaInfo lines, skipping the
     /// first 14 characters of the matching line; without a match it throws error 909.
     /// </summary>
-    public String b(String fileName) {
+    public String GetDocumentId(String fileName) {
       ibr30dr listPath = new ibr30dr();
       ibr30dr query = new ibr30dr();
       ibr30dr metaInfo = new ibr30dr();
@@ -401,16 +401,16 @@ namespace nsoftware.core
       query.j("<Query><Where><Eq><FieldRef Name='LinkFilename'/><Value Type='Text'>");
       query.k(fileName);
       query.k("</Value></Eq></Where></Query>");
-      w();
-      d("GetListItems", listPath);
+      ResetRequest();
+      PrepareCall("GetListItems", listPath);
       g("listName", library.a());
       g("query", query.a());
-      v(abb.a());
+      SendRequest(listsService.a());
       listPath.k("/listitems/rs:data");
-      if (i(o("ItemCount"), "0") != 0) {
+      if (i(GetAttribute("ItemCount"), "0") != 0) {
         listPath.k("/z:row");
         y(listPath.a());
-        metaInfo.j(o("ows_MetaInfo"));
+        metaInfo.j(GetAttribute("ows_MetaInfo"));
         if (metaInfo.e() > 0) {
           ibr30q lines = new ibr30q();
           lines.a(metaInfo.a(), "\r\n");
@@ -430,20 +430,20 @@ namespace nsoftware.core
       return documentId.a();
     }
 
-    public void f(String fileName) {
+    public void ListVersions(String fileName) {
       ibr30dr listPath = new ibr30dr();
       ibr30dr fileUrl = new ibr30dr();
       ibr30dr xpath = new ibr30dr();
       versions.Clear();
-      w();
-      d("GetVersions", listPath);
+      ResetRequest();
+      PrepareCall("GetVersions", listPath);
       fileUrl.a(library);
       if (!fileUrl.i("/")) {
         fileUrl.k("/");
       }
       fileUrl.f(fileName);
       g("fileName", fileUrl.a());
-      v(base.m.a());
+      SendRequest(versionsService.a());
       listPath.k("/results");
       y(listPath.a());
       // The result count less 3 is read as the number of version rows.
@@ -455,28 +455,28 @@ namespace nsoftware.core
         xpath.d((index + 1));
         xpath.k("]");
         y(xpath.a());
-        version.d(o("version"));
-        version.e(o("url"));
-        version.b(o("createdBy"));
-        version.c(o("comments"));
-        version.a(o("created"));
-        version.a(av(o("size")));
+        version.d(GetAttribute("version"));
+        version.e(GetAttribute("url"));
+        version.b(GetAttribute("createdBy"));
+        version.c(GetAttribute("comments"));
+        version.a(GetAttribute("created"));
+        version.a(av(GetAttribute("size")));
         versions.Add(version);
-        a(version.e(), version.d(), version.a(), version.f(), version.b(), version.g());
+        OnVersion(version.e(), version.d(), version.a(), version.f(), version.b(), version.g());
       }
       c8();
     }
 
-    public void a(String document, String folder, String newName) {
-      a(document, folder, newName, false);
+    public void Move(String document, String folder, String newName) {
+      MoveOrCopy(document, folder, newName, false);
     }
 
     /// <summary>
     /// Move and copy share one request that differs only in docopy; with no folder given, the
     /// target is the library itself.
     /// </summary>
-    private void a(String document, String folder, String newName, Boolean copy) {
-      this.a();
+    private void MoveOrCopy(String document, String folder, String newName, Boolean copy) {
+      CheckLibrary();
       ibr30dr oldUrl = new ibr30dr();
       ibr30dr newUrl = new ibr30dr();
       oldUrl.j(document);
@@ -501,8 +501,8 @@ namespace nsoftware.core
       request.j((("method=move+document%3a5%2e0%2e2%2e6738&service_name=&oldUrl=" + oldUrl.a()) + ("&newUrl=" + newUrl.a())));
       request.k(("&url_list=[]&rename_option=findbacklinks&docopy=" + ((copy ? "true" : "false") + "\n")));
       requestBody.j(request.a());
-      a(requestBody, response);
-      this.a(response.a());
+      Post(requestBody, response);
+      CheckReply(response.a());
     }
 
     private ibr30cm owner = null;
@@ -566,7 +566,7 @@ namespace nsoftware.core
       }
     }
 
-    public void a(String name, String fileRef, String created, String modified, String editor, String checkoutUser, String version, Boolean isFolder) {
+    public void OnDocument(String name, String fileRef, String created, String modified, String editor, String checkoutUser, String version, Boolean isFolder) {
       if (owner != null) {
         owner.a(name, fileRef, created, modified, editor, checkoutUser, version, isFolder);
       }
@@ -614,7 +614,7 @@ namespace nsoftware.core
       }
     }
 
-    public void a(String name, String version, String created, long size, String author, String comment) {
+    public void OnVersion(String name, String version, String created, long size, String author, String comment) {
       if (owner != null) {
         owner.a(name, version, created, size, author, comment);
       }

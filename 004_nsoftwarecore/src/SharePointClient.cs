@@ -7,127 +7,127 @@ namespace nsoftware.core
 /// Base class for the SharePoint SOAP client. It holds the service paths, the login, password and
 /// server URL, and it sends requests and reads their replies.
 /// </summary>
-class ibr30a9:ibr30ew
+class SharePointClient:ibr30ew
 {
 	
-	protected internal bool a = false;
+	protected internal bool passValues = false;
 	private ibr30c4 ownerComponent = null;
-	protected internal ibr30dr aaz = new ibr30dr();
-	protected internal ibr30dr aba = new ibr30dr();
-	protected internal ibr30dr abb = new ibr30dr();
-	protected internal ibr30dr abc = new ibr30dr();
-	protected internal ibr30dr abd = new ibr30dr();
-	protected internal ibr30dr h = new ibr30dr();
-	protected internal ibr30dr i = new ibr30dr();
-	protected internal ibr30dr abe = new ibr30dr();
-	protected internal ibr30dr abf = new ibr30dr();
-	protected internal ibr30dr abg = new ibr30dr();
-	protected internal ibr30dr m = new ibr30dr();
-	protected internal ibr30dr n = new ibr30dr();
-	protected internal ibr30dr abh = new ibr30dr();
-	protected internal ibr30dr abi = new ibr30dr();
-	protected internal ibr30dr abj = new ibr30dr();
+	protected internal ibr30dr includedFields = new ibr30dr();
+	protected internal ibr30dr fileData = new ibr30dr();
+	protected internal ibr30dr listsService = new ibr30dr();
+	protected internal ibr30dr websService = new ibr30dr();
+	protected internal ibr30dr userGroupService = new ibr30dr();
+	protected internal ibr30dr adminService = new ibr30dr();
+	protected internal ibr30dr workflowService = new ibr30dr();
+	protected internal ibr30dr spSearchService = new ibr30dr();
+	protected internal ibr30dr searchService = new ibr30dr();
+	protected internal ibr30dr copyService = new ibr30dr();
+	protected internal ibr30dr versionsService = new ibr30dr();
+	protected internal ibr30dr login = new ibr30dr();
+	protected internal ibr30dr password = new ibr30dr();
+	protected internal ibr30dr serverUrl = new ibr30dr();
+	protected internal ibr30dr siteUrl = new ibr30dr();
 	/// <summary>
 	/// Any exception from setup is swallowed, so a failed default load still leaves a usable
 	/// object.
 	/// </summary>
-	public ibr30a9(object owner, object context):base(owner, context)
+	public SharePointClient(object owner, object context):base(owner, context)
 	{
 		if (owner is ibr30c4) {
 			ownerComponent = (ibr30c4) owner;
 		}
-		abc = new ibr30dr();
-		abb = new ibr30dr();
+		websService = new ibr30dr();
+		listsService = new ibr30dr();
 		try {
-			e();
+			Reset();
 			l(4);
 		}
 		catch (ibr30b6) {
 		}
 	}
-	public void  e()
+	public void  Reset()
 	{
 		// Setting the flag before the defaults are loaded lets the overridden g pass values
 		// through to the base during the reset.
-		a = true;
-		aaz.j("Title,ID,Created");
-		abc.j("_vti_bin/Webs.asmx");
-		abb.j("_vti_bin/Lists.asmx");
-		abd.j("_vti_bin/UserGroup.asmx");
-		h.j("_vti_adm/Admin.asmx");
-		i.j("_vti_bin/Workflow.asmx");
-		abe.j("_vti_bin/spsearch.asmx");
-		abf.j("_vti_bin/search.asmx");
-		abg.j("_vti_bin/copy.asmx");
-		m.j("_vti_bin/versions.asmx");
+		passValues = true;
+		includedFields.j("Title,ID,Created");
+		websService.j("_vti_bin/Webs.asmx");
+		listsService.j("_vti_bin/Lists.asmx");
+		userGroupService.j("_vti_bin/UserGroup.asmx");
+		adminService.j("_vti_adm/Admin.asmx");
+		workflowService.j("_vti_bin/Workflow.asmx");
+		spSearchService.j("_vti_bin/spsearch.asmx");
+		searchService.j("_vti_bin/search.asmx");
+		copyService.j("_vti_bin/copy.asmx");
+		versionsService.j("_vti_bin/versions.asmx");
 		// Only the values are reset here; the service paths stay as set above.
-		w();
+		ResetRequest();
 	}
-	public void  w()
+	public void  ResetRequest()
 	{
 		base.e();
-		((ibr30ak)this).a(0L);
+		a(0L);
 		// The stored login and password are pushed into the base transport each time a request is
 		// built, so changes made between calls take effect.
-		p(n.a());
-		w(abh.a());
+		SetTransportLogin(login.a());
+		SetTransportPassword(password.a());
 	}
 	protected internal override void  g(nsoftware.core.j2cs.ibr30j value)
 	{
-		// While c is sending a raw request the flag is false, and values that reach g are not
+		// While SendRaw is sending a raw request the flag is false, and values that reach g are not
 		// passed to the base.
-		if (a) {
+		if (passValues) {
 			base.g(value);
 		}
 	}
-	public string aa()
+	public string GetSoapResponse()
 	{
 		return au();
 	}
-	public void  k(string login)
+	public void  SetLogin(string login)
 	{
-		n.j(login);
+		this.login.j(login);
 	}
-	public void  l(string password)
+	public void  SetPassword(string password)
 	{
-		abh.j(password);
+		this.password.j(password);
 	}
-	public void  j(string url)
+	public void  SetUrl(string url)
 	{
-		abi.j(url);
-		if (!abi.i("/")) {
-			abi.k("/");
+		serverUrl.j(url);
+		if (!serverUrl.i("/")) {
+			serverUrl.k("/");
 		}
 	}
-	protected internal void  p(string login)
+	protected internal void  SetTransportLogin(string login)
 	{
 		base.k(login);
 	}
-	protected internal void  w(string password)
+	protected internal void  SetTransportPassword(string password)
 	{
 		base.l(password);
 	}
-	protected internal void  q(string url)
+	protected internal void  SetTransportUrl(string url)
 	{
 		base.j(url);
 	}
-	public string u()
+	public string GetLogin()
 	{
-		return n.a();
+		return login.a();
 	}
-	public string x()
+	public string GetPassword()
 	{
-		return abh.a();
+		return password.a();
 	}
-	public string z()
+	public string GetUrl()
 	{
-		return abi.a();
+		return serverUrl.a();
 	}
-	protected internal void  v()
+	protected internal void  CheckUrl()
 	{
 		// This throws only when both the server URL and the SiteURL setting are empty. Either one
 		// is enough.
-		if (!(abi.e() != 0 || !(abj.e() == 0))) {
+		if (!(serverUrl.e() != 0 || !(siteUrl.e() == 0))) {
 			throw new ibr30b6(905, "Please provide a URL for the SharePoint server.");
 		}
 	}
@@ -135,7 +135,7 @@ class ibr30a9:ibr30ew
 	/// Walks each indexed Results entry in the reply and throws on the first one that has an
 	/// ErrorText child. If the Results node is missing, nothing is checked.
 	/// </summary>
-	protected internal void  f(string methodName, string resultNode)
+	protected internal void  CheckResultErrors(string methodName, string resultNode)
 	{
 		ibr30dr resultName = new ibr30dr();
 		resultName.j(resultNode);
@@ -175,7 +175,7 @@ class ibr30a9:ibr30ew
 	/// Encodes characters as _xHHHH_ escapes, for example "My List" becomes "My_x0020_List". Any
 	/// other character is copied unchanged, and target is cleared first.
 	/// </summary>
-	protected internal void  b(ibr30dr source, ibr30dr target)
+	protected internal void  EncodeName(ibr30dr source, ibr30dr target)
 	{
 		target.b();
 		int index = 0;
@@ -205,16 +205,16 @@ class ibr30a9:ibr30ew
 			index++;
 		}
 	}
-	protected internal void  d(string methodName, ibr30dr resultPath)
+	protected internal void  PrepareCall(string methodName, ibr30dr resultPath)
 	{
-		b(methodName, "", resultPath);
+		PrepareCall(methodName, "", resultPath);
 	}
 	/// <summary>
 	/// Every call in the directory service builds its namespace and SOAPAction from the same base
 	/// URI. For example "AddGroup" with "directory/" gives ".../soap/directory/AddGroup". The
 	/// result path points at &lt;Method&gt;Response/&lt;Method&gt;Result.
 	/// </summary>
-	protected internal void  b(string methodName, string namespaceSuffix, ibr30dr resultPath)
+	protected internal void  PrepareCall(string methodName, string namespaceSuffix, ibr30dr resultPath)
 	{
 		ibr30dr namespaceUri = new ibr30dr();
 		ibr30dr soapAction = new ibr30dr();
@@ -222,8 +222,8 @@ class ibr30a9:ibr30ew
 		aa(methodName);
 		namespaceUri.j("http://schemas.microsoft.com/sharepoint/soap/");
 		namespaceUri.k(namespaceSuffix);
-		w(x());
-		p(u());
+		SetTransportPassword(GetPassword());
+		SetTransportLogin(GetLogin());
 		soapAction.j("http://schemas.microsoft.com/sharepoint/soap/");
 		soapAction.k(namespaceSuffix);
 		soapAction.k(methodName);
@@ -240,38 +240,38 @@ class ibr30a9:ibr30ew
 	/// is cleared while the request is set up and is set again only on success. If the request
 	/// throws, the flag stays false.
 	/// </summary>
-	public string c(string url, string postData, string contentType)
+	public string SendRaw(string url, string postData, string contentType)
 	{
 		base.a2();
-		a = false;
+		passValues = false;
 		base.m(1);
-		p(u());
-		w(x());
-		((ibr30ak)this).a(0L);
+		SetTransportLogin(GetLogin());
+		SetTransportPassword(GetPassword());
+		a(0L);
 		if (contentType != null) {
 			ai(contentType);
 		}
 		if (postData != null) {
 			base.a(ibr30b3.e(postData));
-			q(url);
+			SetTransportUrl(url);
 			base.n(2);
 		}
 		else {
 			base.m(url);
-			q(url);
+			SetTransportUrl(url);
 			base.n(1);
 		}
-		a = true;
+		passValues = true;
 		return ibr30b3.b(bk());
 	}
-	protected internal void  t(string fileName)
+	protected internal void  ReadFile(string fileName)
 	{
 		try {
 			core.j2cs.ibr30g file = new core.j2cs.ibr30g(fileName);
 			using (core.j2cs.ibr30c stream = new core.j2cs.ibr30c(file)) {
 				byte[] data = new byte[(int) file.e()];
 				stream.bp(data, 0, (int) file.e());
-				aba.b(data);
+				fileData.b(data);
 			}
 		}
 		catch (System.IO.FileNotFoundException) {
@@ -285,20 +285,20 @@ class ibr30a9:ibr30ew
 	/// Sends the prepared request to SiteURL if it is set, otherwise to the server URL plus the
 	/// service path. Faults are turned into error 909 with the server's message.
 	/// </summary>
-	protected internal void  v(string servicePath)
+	protected internal void  SendRequest(string servicePath)
 	{
 		ibr30dr url = new ibr30dr();
 		ibr30dr response = new ibr30dr();
 		ibr30dr message = new ibr30dr();
 		try {
-			v();
-			if (abj.e() > 0) {
-				q(abj.a());
+			CheckUrl();
+			if (siteUrl.e() > 0) {
+				SetTransportUrl(siteUrl.a());
 			}
 			else {
-				url.j(abi.a());
+				url.j(serverUrl.a());
 				url.k(servicePath);
-				q(url.a());
+				SetTransportUrl(url.a());
 			}
 			j(1);
 			aw();
@@ -334,14 +334,13 @@ class ibr30a9:ibr30ew
 			}
 		}
 	}
-	protected internal string o(string name)
+	protected internal string GetAttribute(string name)
 	{
-		string value = ac(name);
-		return value;
+		return ac(name);
 	}
-	protected internal bool s(string name)
+	protected internal bool GetBoolAttribute(string name)
 	{
-		string value = o(name);
+		string value = GetAttribute(name);
 		if (k(value, "") == 0)
 			return false;
 		if (k(value, "1") == 0)
@@ -350,9 +349,9 @@ class ibr30a9:ibr30ew
 			return true;
 		return false;
 	}
-	protected internal int r(string name)
+	protected internal int GetIntAttribute(string name)
 	{
-		string value = o(name);
+		string value = GetAttribute(name);
 		return av(value);
 	}
 	/// <summary>
@@ -360,7 +359,7 @@ class ibr30a9:ibr30ew
 	/// &amp;quot; &amp;lt; &amp;gt;) are kept as they are, so escaping twice does not change the
 	/// text again. Any other '&amp;' becomes &amp;amp;.
 	/// </summary>
-	protected internal void  c(ibr30dr text)
+	protected internal void  EscapeXml(ibr30dr text)
 	{
 		ibr30dr escaped = new ibr30dr();
 		int index = 0;
@@ -417,7 +416,7 @@ class ibr30a9:ibr30ew
 	/// and returns its ID attribute. Without "@" the element's text is returned, and if there is no
 	/// reply the result is empty.
 	/// </summary>
-	public string u(string path)
+	public string ReadReplyValue(string path)
 	{
 		ibr30dr response = new ibr30dr();
 		ibr30dr attribute = new ibr30dr();
@@ -434,7 +433,7 @@ class ibr30a9:ibr30ew
 			}
 			y(element.a());
 			if (!attribute.d("")) {
-				result = o(attribute.a());
+				result = GetAttribute(attribute.a());
 			}
 			else {
 				result = ae();
@@ -460,15 +459,15 @@ class ibr30a9:ibr30ew
 		}
 		else if (setting.a("SiteURL")) {
 			if (setting.c()) {
-				return abj.a();
+				return siteUrl.a();
 			}
-			abj.j(setting.g());
+			siteUrl.j(setting.g());
 		}
 		else if (setting.a("IncludedFields")) {
 			if (setting.c()) {
-				return aaz.a();
+				return includedFields.a();
 			}
-			aaz.j(setting.g());
+			includedFields.j(setting.g());
 		}
 		else {
 			return base.c6(setting);

@@ -6,9 +6,9 @@ namespace nsoftware.core
   /// Named item with flags; every setter but content marks it changed, and every constructor starts
   /// it as changed and enabled.
   /// </summary>
-  internal class ibr30bz : Object, ICloneable
+  internal class NamedItem : Object, ICloneable
   {
-    public ibr30bz() {
+    public NamedItem() {
       changed = true;
       encoded = false;
       kind = 0;
@@ -18,7 +18,7 @@ namespace nsoftware.core
       position = 0;
     }
 
-    public ibr30bz(String itemName, String itemValue) {
+    public NamedItem(String itemName, String itemValue) {
       changed = true;
       name.j(itemName);
       value.j(itemValue);
@@ -30,7 +30,7 @@ namespace nsoftware.core
       position = 0;
     }
 
-    public ibr30bz(String itemName, String itemValue, String itemType) {
+    public NamedItem(String itemName, String itemValue, String itemType) {
       changed = true;
       name.j(itemName);
       value.j(itemValue);
@@ -43,7 +43,7 @@ namespace nsoftware.core
       position = 0;
     }
 
-    public ibr30bz(String itemName, String itemValue, Boolean isOptional) {
+    public NamedItem(String itemName, String itemValue, Boolean isOptional) {
       changed = true;
       name.j(itemName);
       value.j(itemValue);
@@ -55,7 +55,7 @@ namespace nsoftware.core
       position = 0;
     }
 
-    public ibr30bz(String itemName, String itemValue, String itemType, Boolean isOptional) {
+    public NamedItem(String itemName, String itemValue, String itemType, Boolean isOptional) {
       changed = true;
       name.j(itemName);
       value.j(itemValue);
@@ -68,116 +68,116 @@ namespace nsoftware.core
       position = 0;
     }
 
-    public Boolean b() {
+    public Boolean IsChanged() {
       return changed;
     }
 
-    public String e() {
+    public String GetPrefix() {
       return prefix.a();
     }
 
-    public String a() {
+    public String GetItemType() {
       return type.a();
     }
 
-    public String c() {
+    public String GetValue() {
       return value.a();
     }
 
-    public Boolean i() {
+    public Boolean IsEncoded() {
       return encoded;
     }
 
-    public int h() {
+    public int GetKind() {
       return kind;
     }
 
-    public String k() {
+    public String GetName() {
       return name.a();
     }
 
-    public Boolean j() {
+    public Boolean IsOptional() {
       return optional;
     }
 
-    public String d() {
+    public String GetContent() {
       return content.a();
     }
 
-    public Boolean g() {
+    public Boolean IsHidden() {
       return hidden;
     }
 
-    public Boolean m() {
+    public Boolean IsEnabled() {
       return enabled;
     }
 
-    public int l() {
+    public int GetPosition() {
       return position;
     }
 
-    public String f() {
+    public String GetDescription() {
       return description.a();
     }
 
-    public void d(String text) {
+    public void SetPrefix(String text) {
       changed = true;
       prefix.j(text);
     }
 
-    public void g(String text) {
+    public void SetItemType(String text) {
       changed = true;
       type.j(text);
     }
 
-    public void a(String text) {
+    public void SetValue(String text) {
       changed = true;
       value.j(text);
     }
 
-    public void a(Boolean flag) {
+    public void SetEncoded(Boolean flag) {
       changed = true;
       encoded = flag;
     }
 
-    public void a(int number) {
+    public void SetKind(int number) {
       changed = true;
       kind = number;
     }
 
-    public void e(String text) {
+    public void SetName(String text) {
       changed = true;
       name.j(text);
     }
 
-    public void c(Boolean flag) {
+    public void SetOptional(Boolean flag) {
       changed = true;
       optional = flag;
     }
 
-    public void f(String text) {
+    public void SetContent(String text) {
       // Changed is set only when the new content is empty, and text.Length throws on null, so
       // content can never be set to null.
-      changed = c(text) == 0;
+      changed = LengthOf(text) == 0;
       content.j(text);
     }
 
-    public void b(Boolean flag) {
+    public void SetHidden(Boolean flag) {
       changed = true;
       hidden = flag;
     }
 
-    public void d(Boolean flag) {
+    public void SetEnabled(Boolean flag) {
       changed = true;
       enabled = flag;
     }
 
-    public void b(int number) {
+    public void SetPosition(int number) {
       changed = true;
       position = number;
     }
 
-    public void b(String text) {
+    public void SetDescription(String text) {
       changed = true;
       description.j(text);
     }
@@ -185,7 +185,7 @@ namespace nsoftware.core
     /// <summary>
     /// Throws on null rather than returning zero.
     /// </summary>
-    public int c(String text) {
+    public int LengthOf(String text) {
         return text.Length;
     }
 
