@@ -692,9 +692,9 @@ Partial Public Class MSDynamicsCRM
         For Each Key In c.Keys
             Try
                 If de.Properties.Contains(Key) Then
-                    de.Properties(Key) = CreateProperty(GetPropertyType(Key, de.Name), c.VE(V, c(Key)), Key)
+                    de.Properties(Key) = CreateProperty(GetPropertyType(Key, de.Name), c.FromVisitor(V, c(Key)), Key)
                 Else
-                    de.Properties.Add(CreateProperty(GetPropertyType(Key, de.Name), c.VE(V, c(Key)), Key))
+                    de.Properties.Add(CreateProperty(GetPropertyType(Key, de.Name), c.FromVisitor(V, c(Key)), Key))
                 End If
 
             Catch ex As Exception
@@ -715,7 +715,7 @@ Partial Public Class MSDynamicsCRM
         For Each Key In c.Keys
             Try
                 If D.Properties.Contains(Key) Then
-                    Dim strVal As String = c.VE(V, c(Key))
+                    Dim strVal As String = c.FromVisitor(V, c(Key))
 
                     If strVal.Length > 0 Then
 
@@ -724,7 +724,7 @@ Partial Public Class MSDynamicsCRM
                     End If
                 Else
 
-                    D.Properties.Add(CreateProperty(GetPropertyType(Key, D.Name), c.VE(V, c(Key)), Key))
+                    D.Properties.Add(CreateProperty(GetPropertyType(Key, D.Name), c.FromVisitor(V, c(Key)), Key))
 
                 End If
             Catch ex As Exception
@@ -736,7 +736,7 @@ Partial Public Class MSDynamicsCRM
 
     ''' <summary>
     ''' Fills a visitor from a CRM record through the read mapping for its entity type. Fields the
-    ''' mapping omits keep V's current value as FE's default. With no mapping, an error is raised
+    ''' mapping omits keep V's current value as FromEntity's default. With no mapping, an error is raised
     ''' and a blank visitor is returned in place of V.
     ''' </summary>
     Public Function EntityToContact(ByVal entity As Sdk.DynamicEntity, ByVal V As WOClient.tpVisitorContact) As WOClient.tpVisitorContact
@@ -754,7 +754,7 @@ Partial Public Class MSDynamicsCRM
         End If
         With m
 
-            V.CRMID = .FE(entity, m("crmid"), V.CRMID)
+            V.CRMID = .FromEntity(entity, m("crmid"), V.CRMID)
             ' When the record differs from the one V was linked to, V is replaced by a fresh
             ' visitor holding only the new id and type, so details from the old record cannot
             ' carry over. A V whose OldCRMID is "" keeps its fields, which lets an auto-match add
@@ -764,22 +764,22 @@ Partial Public Class MSDynamicsCRM
             ElseIf V.OldCRMID.Length > 0 And V.CRMID <> V.OldCRMID Then
                 V = New WOClient.tpVisitorContact With {.CRMID = V.CRMID, .CRMType = V.CRMType}
             End If
-            V.City = .FE(entity, m("city"), V.City)
-            V.Company = .FE(entity, m("company"), V.Company)
-            V.Country = .FE(entity, m("country"), V.Country)
-            V.Email = .FE(entity, m("email"), V.Email)
-            V.Fax = .FE(entity, m("fax"), V.Fax)
-            V.FriendlyName = .FE(entity, m("friendlyname"), V.FriendlyName)
-            V.Notes = .FE(entity, m("notes"), V.Notes)
-            V.ParentID = .FE(entity, m("parentid"), V.ParentID)
-            V.Phone = .FE(entity, m("phone"), V.Phone)
-            V.PostalCode = .FE(entity, m("postalcode"), V.PostalCode)
-            V.State = .FE(entity, m("state"), V.State)
-            V.Street = .FE(entity, m("street"), V.Street)
-            V.WebAddress = .FE(entity, m("webaddress"), V.WebAddress)
+            V.City = .FromEntity(entity, m("city"), V.City)
+            V.Company = .FromEntity(entity, m("company"), V.Company)
+            V.Country = .FromEntity(entity, m("country"), V.Country)
+            V.Email = .FromEntity(entity, m("email"), V.Email)
+            V.Fax = .FromEntity(entity, m("fax"), V.Fax)
+            V.FriendlyName = .FromEntity(entity, m("friendlyname"), V.FriendlyName)
+            V.Notes = .FromEntity(entity, m("notes"), V.Notes)
+            V.ParentID = .FromEntity(entity, m("parentid"), V.ParentID)
+            V.Phone = .FromEntity(entity, m("phone"), V.Phone)
+            V.PostalCode = .FromEntity(entity, m("postalcode"), V.PostalCode)
+            V.State = .FromEntity(entity, m("state"), V.State)
+            V.Street = .FromEntity(entity, m("street"), V.Street)
+            V.WebAddress = .FromEntity(entity, m("webaddress"), V.WebAddress)
             ' Falls back to the lowercased entity name when the mapping has no crmtype, or the
             ' record has no attribute of that name.
-            V.CRMType = .FE(entity, m("crmtype"), entity.Name.ToLower)
+            V.CRMType = .FromEntity(entity, m("crmtype"), entity.Name.ToLower)
         End With
         Return V
 
@@ -890,8 +890,7 @@ Partial Public Class MSDynamicsCRM
     ''' </summary>
     Public Shared Function TypeToString(ByVal pr As Object) As String
         If TypeOf pr Is String Then
-            Dim str As String = CStr(pr)
-            Return str
+            Return CStr(pr)
         End If
         If TypeOf pr Is Microsoft.Crm.Sdk.CrmNumberProperty Then
             Dim c As Microsoft.Crm.Sdk.CrmNumberProperty = CType(pr, Microsoft.Crm.Sdk.CrmNumberProperty)
@@ -1036,7 +1035,7 @@ Partial Public Class MSDynamicsCRM
             request.EntityItems = EntityItems.IncludeAttributes
 
             Dim response As RetrieveEntityResponse = TryCast(meta.Execute(request), RetrieveEntityResponse)
-            If (Not (response) Is Nothing) Then
+            If response IsNot Nothing Then
                 Dim tmd As Microsoft.Crm.Sdk.Metadata.AttributeMetadata
                 For Each tmd In response.EntityMetadata.Attributes
                     MetaTypes.Add(typename & "_" & tmd.LogicalName.ToLower, tmd.AttributeType)
@@ -1049,9 +1048,7 @@ Partial Public Class MSDynamicsCRM
     End Function
 
     Public Function NewID() As String
-        Dim id As Guid = System.Guid.NewGuid
-        Dim sid As String = id.ToString
-        Return sid
+        Return Guid.NewGuid.ToString
     End Function
     ''' <summary>
     ''' Sets up two mapping tables per entity type. ContactMappings, keyed
@@ -1068,7 +1065,7 @@ Partial Public Class MSDynamicsCRM
         Dim myem As New EntityMapping
 
 
-        ' Left side is the visitor field name known to VE and EntityToContact; right side is the
+        ' Left side is the visitor field name known to FromVisitor and EntityToContact; right side is the
         ' CRM attribute logical name.
         myem("friendlyname") = "name"
         myem("phone") = "telephone1"
@@ -1088,7 +1085,7 @@ Partial Public Class MSDynamicsCRM
         VisitorMappings.Add("tpVisitorContact>account", emflip)
 
         myem = New EntityMapping
-        ' Templates start with "~". FE fills each {attribute} from the record, so firstname "Ann"
+        ' Templates start with "~". FromEntity fills each {attribute} from the record, so firstname "Ann"
         ' and lastname "Lee" give FriendlyName "Ann Lee".
         myem("friendlyname") = "~{firstname} {lastname}"
         myem("phone") = "telephone1"
@@ -1104,11 +1101,11 @@ Partial Public Class MSDynamicsCRM
         myem("crmid") = "leadid"
         ContactMappings.Add("lead>tpVisitorContact", myem)
         emflip = myem.InvertMapping()
-        ' Added after inversion because the friendlyname template was skipped there. VE splits
+        ' Added after inversion because the friendlyname template was skipped there. FromVisitor splits
         ' FriendlyName to supply both values.
         emflip("firstname") = "firstname"
         emflip("lastname") = "lastname"
-        ' Used only for new leads. VE fills {domain} from the visitor, so a visitor with domain d
+        ' Used only for new leads. FromVisitor fills {domain} from the visitor, so a visitor with domain d
         ' gets topic "Visitor on Website d".
         emflip("topic") = "~Visitor on Website {domain}"
         VisitorMappings.Add("tpVisitorContact>lead", emflip)
@@ -1151,7 +1148,7 @@ Partial Public Class MSDynamicsCRM
 
         Default Public Property Item(ByVal key As String) As String
             Get
-                ' A missing key reads as "" instead of Nothing. FE relies on this to treat an
+                ' A missing key reads as "" instead of Nothing. FromEntity relies on this to treat an
                 ' unmapped field as "keep the default".
                 If HT.ContainsKey(key) Then Return CStr(HT(key)) Else Return ""
             End Get
@@ -1162,11 +1159,11 @@ Partial Public Class MSDynamicsCRM
         End Property
         ''' <summary>
         ''' Reads one visitor field from a CRM record. Prop is either an attribute name or, when it
-        ''' starts with "~", a template whose {name} parts are each filled by a recursive FE call
+        ''' starts with "~", a template whose {name} parts are each filled by a recursive FromEntity call
         ''' with an empty default. An empty Prop means the field is unmapped, and DefaultVal comes
         ''' back unchanged.
         ''' </summary>
-        Public Function FE(ByVal entity As Sdk.DynamicEntity, ByVal Prop As String, Optional ByVal DefaultVal As String = "") As String
+        Public Function FromEntity(ByVal entity As Sdk.DynamicEntity, ByVal Prop As String, Optional ByVal DefaultVal As String = "") As String
             If Prop = "" Then Return DefaultVal
             If Prop.StartsWith("~") Then
                 Prop = Prop.Remove(0, 1)
@@ -1179,7 +1176,7 @@ Partial Public Class MSDynamicsCRM
                     Dim s As String = Mid(Prop, c + 1, InStr(c, Prop, "}") - c - 1)
                     ' Replace swaps every copy of the placeholder at once. If a filled value
                     ' itself contains "{", it is expanded again on the next pass.
-                    Prop = Replace(Prop, "{" & s & "}", FE(entity, s), 1, -1, CompareMethod.Binary)
+                    Prop = Replace(Prop, "{" & s & "}", FromEntity(entity, s), 1, -1, CompareMethod.Binary)
                     c = InStr(1, Prop, "{")
                 Loop
                 Return Prop
@@ -1192,17 +1189,17 @@ Partial Public Class MSDynamicsCRM
 
         End Function
         ''' <summary>
-        ''' Mirror of FE for the write direction. Field is a visitor field name or a "~" template,
+        ''' Mirror of FromEntity for the write direction. Field is a visitor field name or a "~" template,
         ''' and an empty result falls back to DefaultVal. An unknown name gives "" rather than
         ''' throwing.
         ''' </summary>
-        Public Function VE(ByVal V As WOClient.tpVisitorContact, ByVal Field As String, Optional ByVal DefaultVal As String = "") As String
+        Public Function FromVisitor(ByVal V As WOClient.tpVisitorContact, ByVal Field As String, Optional ByVal DefaultVal As String = "") As String
             If Field.StartsWith("~") Then
                 Field = Field.Remove(0, 1)
                 Dim c As Integer = InStr(1, Field, "{")
                 Do Until c = 0 Or c = Field.Length
                     Dim s As String = Mid(Field, c + 1, InStr(c, Field, "}") - c - 1)
-                    Field = Replace(Field, "{" & s & "}", VE(V, s), 1, -1, CompareMethod.Binary)
+                    Field = Replace(Field, "{" & s & "}", FromVisitor(V, s), 1, -1, CompareMethod.Binary)
                     c = InStr(1, Field, "{")
                 Loop
                 Return Field

@@ -8,30 +8,30 @@ Imports MSCRM4
 Public Class MSDynamicsCRMRulesTests
 
     <Fact>
-    Public Sub FEFillsTemplatesAndFallsBackToTheDefault()
+    Public Sub FromEntityFillsTemplatesAndFallsBackToTheDefault()
         Dim m As New MSDynamicsCRM.EntityMapping
         Dim record As New DynamicEntity With {.Name = "lead"}
         record.Properties.Add(New StringProperty("firstname", "Ann"))
-        Assert.Equal("Ann ", m.FE(record, "~{firstname} {lastname}"))
-        Assert.Equal("kept", m.FE(record, "lastname", "kept"))
-        Assert.Equal("kept", m.FE(record, "", "kept"))
-        Assert.Equal("Ann", m.FE(record, "firstname", "kept"))
+        Assert.Equal("Ann ", m.FromEntity(record, "~{firstname} {lastname}"))
+        Assert.Equal("kept", m.FromEntity(record, "lastname", "kept"))
+        Assert.Equal("kept", m.FromEntity(record, "", "kept"))
+        Assert.Equal("Ann", m.FromEntity(record, "firstname", "kept"))
     End Sub
 
     <Fact>
-    Public Sub VESplitsTheFriendlyNameAndFillsTemplates()
+    Public Sub FromVisitorSplitsTheFriendlyNameAndFillsTemplates()
         Dim m As New MSDynamicsCRM.EntityMapping
         Dim v As tpVisitorContact = MSDynamicsCRMTests.NewVisitor()
         v.FriendlyName = "Mary Ann Lee"
         v.Domain = "shop.example"
-        Assert.Equal("Mary", m.VE(v, "firstname"))
-        Assert.Equal("Lee", m.VE(v, "lastname"))
-        Assert.Equal("Visitor on Website shop.example", m.VE(v, "~Visitor on Website {domain}"))
-        Assert.Equal("none", m.VE(v, "phone", "none"))
-        Assert.Equal("", m.VE(v, "nosuchfield"))
+        Assert.Equal("Mary", m.FromVisitor(v, "firstname"))
+        Assert.Equal("Lee", m.FromVisitor(v, "lastname"))
+        Assert.Equal("Visitor on Website shop.example", m.FromVisitor(v, "~Visitor on Website {domain}"))
+        Assert.Equal("none", m.FromVisitor(v, "phone", "none"))
+        Assert.Equal("", m.FromVisitor(v, "nosuchfield"))
         v.FriendlyName = "Cher"
-        Assert.Equal("Cher", m.VE(v, "firstname"))
-        Assert.Equal("Cher", m.VE(v, "lastname"))
+        Assert.Equal("Cher", m.FromVisitor(v, "firstname"))
+        Assert.Equal("Cher", m.FromVisitor(v, "lastname"))
     End Sub
 
     <Fact>
