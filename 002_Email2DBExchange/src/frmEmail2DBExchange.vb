@@ -213,11 +213,11 @@ Public Class frmEmail2DBExchange
             CheckParentNode(parentNode)
         End If
     End Sub
-    Private Sub treeview_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeFolders.AfterCheck
+    Private Sub TreeFolders_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeFolders.AfterCheck
         ' Setting child.Checked raises AfterCheck again, so the handler is detached while
         ' cascading to stop every child restarting the cascade.
-        RemoveHandler TreeFolders.AfterCheck, AddressOf treeview_AfterCheck
+        RemoveHandler TreeFolders.AfterCheck, AddressOf TreeFolders_AfterCheck
         CheckChildNode(e.Node)
-        AddHandler TreeFolders.AfterCheck, AddressOf treeview_AfterCheck
+        AddHandler TreeFolders.AfterCheck, AddressOf TreeFolders_AfterCheck
     End Sub
 End Class
