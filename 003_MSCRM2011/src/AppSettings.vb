@@ -244,15 +244,15 @@
     End Function
     Public Function SaveAppSettings() As Boolean
         Dim SavePath As String
-        Dim SetDeserial As System.Xml.Serialization.XmlSerializer = Nothing
+        Dim SetSerializer As System.Xml.Serialization.XmlSerializer = Nothing
         Dim SaveFile As System.IO.StreamWriter = Nothing
         Try
-            SetDeserial = New System.Xml.Serialization.XmlSerializer(GetType(AppSettings))
+            SetSerializer = New System.Xml.Serialization.XmlSerializer(GetType(AppSettings))
             SavePath = System.Windows.Forms.Application.LocalUserAppDataPath
             SavePath = SavePath.Replace("\" & System.Windows.Forms.Application.ProductVersion, "")
             ' Overwrites any existing file.
             SaveFile = New IO.StreamWriter(SavePath & "\WOSCRMCRM.config", False)
-            SetDeserial.Serialize(SaveFile, Me)
+            SetSerializer.Serialize(SaveFile, Me)
         Catch ex As Exception
             ' Any failure, including a path or write error, returns False.
             Return False

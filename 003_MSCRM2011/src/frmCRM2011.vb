@@ -14,7 +14,7 @@ Public Class frmCRM2011
 
     Public Sub New()
         InitializeComponent()
-        AddHandler Load, AddressOf frmCRM4_Load
+        AddHandler Load, AddressOf frmCRM2011_Load
     End Sub
 
     ''' <summary>
@@ -23,7 +23,7 @@ Public Class frmCRM2011
     ''' Mono raises Load again when the form's window is made anew (as ShowInTaskbar does), so
     ''' this runs once.
     ''' </summary>
-    Private Sub frmCRM4_Load(sender As Object, e As EventArgs)
+    Private Sub frmCRM2011_Load(sender As Object, e As EventArgs)
         If MSD IsNot Nothing Then Return
         ChatContacts = New Hashtable
         CallContacts = New Hashtable
@@ -180,7 +180,7 @@ Public Class frmCRM2011
         End Try
     End Sub
 
-    Private Sub MSG_SettingsChange(Setting As String) Handles MSD.SettingsChange
+    Private Sub MSD_SettingsChange(Setting As String) Handles MSD.SettingsChange
         Try
             If WOP IsNot Nothing Then WOP.PluginConfigurationChange(MyName, Setting)
         Catch ex As Exception
@@ -203,7 +203,7 @@ Public Class frmCRM2011
         End If
     End Sub
 
-    Private Sub WOPlugin_ShowConfiguration(ByRef PluginName As String) Handles WOP.ShowConfiguration
+    Private Sub WOP_ShowConfiguration(ByRef PluginName As String) Handles WOP.ShowConfiguration
         If PluginName = MyName Then
             If InvokeRequired Then
                 ShowForm()

@@ -180,7 +180,7 @@ Public Class frmSearchOptions
 
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnReset.Click
+    Private Sub btnReset_Click(sender As Object, e As EventArgs) Handles btnReset.Click
 
         ' Only the list is cleared; stored mappings remain until OK rebuilds the settings.
         Me.ListOptions.Items.Clear()
