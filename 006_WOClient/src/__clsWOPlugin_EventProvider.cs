@@ -39,7 +39,7 @@ namespace WOClient
             // fields as they were.
             Guid g = new Guid(new byte[] {0xa2, 0x64, 0x50, 0xbf, 0x95, 0xc2, 0x2e, 0x43, 0x89, 0x15, 0x1a, 0x04, 0x70, 0x96, 0xab, 0x64 });
             m_ConnectionPointContainer.FindConnectionPoint(ref g, out icp);
-            m_ConnectionPoint = (IConnectionPoint)icp;
+            m_ConnectionPoint = icp;
             // A fresh list starts with each lookup, keeping the rule that the list and the
             // connection point are either both set or both null.
             m_aEventSinkHelpers = new ArrayList();
